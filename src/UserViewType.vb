@@ -1,0 +1,5 @@
+Public Enum UserViewType
+    Customer
+    Partner
+    PartnerCustomer
+End Enum
