@@ -1,0 +1,81 @@
+#!/usr/bin/env bash
+# Builds galnetix and serves src/ with fastcgi-mono-server4 behind nginx on 127.0.0.1:${PORT:-8080}.
+# Runs in the foreground; Ctrl-C stops both. Needs Debian's mono-devel, mono-fastcgi-server4, nginx-light.
+set -euo pipefail
+root=$(cd "$(dirname "$0")" && pwd)
+port=${PORT:-8080}
+fport=${FASTCGI_PORT:-$((port + 1000))}
+store=${GALNETIX_EXCHANGE_STORE:-$root/src/App_Data/ExchangeStore}
+[ "${NO_BUILD:-}" = 1 ] || dotnet build "$root/galnetix.sln" -nologo -v:q
+
+# Windows time-zone ids (used by the code and the data) beside the IANA ones, for Mono's TZDIR.
+tzdir=${TZDIR_GALNETIX:-/tmp/galnetix-zoneinfo}
+if [ ! -e "$tzdir/W. Europe Standard Time" ]; then
+  mkdir -p "$tzdir"
+  for f in /usr/share/zoneinfo/*; do ln -sfn "$f" "$tzdir/$(basename "$f")"; done
+  while IFS='=' read -r win iana; do ln -sfn "/usr/share/zoneinfo/$iana" "$tzdir/$win"; done <<'TZ'
+W. Europe Standard Time=Europe/Berlin
+Central Europe Standard Time=Europe/Budapest
+Central European Standard Time=Europe/Warsaw
+Romance Standard Time=Europe/Paris
+GMT Standard Time=Europe/London
+Greenwich Standard Time=Atlantic/Reykjavik
+E. Europe Standard Time=Europe/Chisinau
+FLE Standard Time=Europe/Kiev
+GTB Standard Time=Europe/Bucharest
+Russian Standard Time=Europe/Moscow
+Eastern Standard Time=America/New_York
+Central Standard Time=America/Chicago
+Mountain Standard Time=America/Denver
+Pacific Standard Time=America/Los_Angeles
+China Standard Time=Asia/Shanghai
+Tokyo Standard Time=Asia/Tokyo
+India Standard Time=Asia/Kolkata
+AUS Eastern Standard Time=Australia/Sydney
+UTC=Etc/UTC
+TZ
+fi
+export TZDIR=$tzdir MONO_IOMAP=all GALNETIX_EXCHANGE_STORE=$store
+
+# A new store starts from the sample directory of the Exchange stand-in.
+if [ ! -d "$store" ] && [ -d "$root/stubs/Independentsoft.Exchange/SampleStore" ]; then
+  mkdir -p "$store" && cp -r "$root/stubs/Independentsoft.Exchange/SampleStore/." "$store/"
+fi
+
+conf=$(mktemp -d)
+cat > "$conf/nginx.conf" <<NGINX
+daemon off;
+worker_processes 1;
+pid $conf/nginx.pid;
+error_log $conf/error.log;
+events { worker_connections 256; }
+http {
+  access_log off;
+  client_body_temp_path $conf/body;
+  fastcgi_temp_path $conf/fastcgi;
+  proxy_temp_path $conf/proxy;
+  uwsgi_temp_path $conf/uwsgi;
+  scgi_temp_path $conf/scgi;
+  server {
+    listen 127.0.0.1:$port;
+    root $root/src;
+    location / {
+      index default.aspx;
+      fastcgi_index default.aspx;
+      fastcgi_pass 127.0.0.1:$fport;
+      include /etc/nginx/fastcgi_params;
+      fastcgi_param SCRIPT_FILENAME \$document_root\$fastcgi_script_name;
+      fastcgi_param PATH_INFO "";
+    }
+  }
+}
+NGINX
+
+cd "$root/src"
+fastcgi-mono-server4 "/applications=/:$root/src/" "/socket=tcp:127.0.0.1:$fport" /printlog=false &
+mono_pid=$!
+nginx -c "$conf/nginx.conf" &
+nginx_pid=$!
+trap 'kill $nginx_pid $mono_pid 2>/dev/null; wait 2>/dev/null; rm -rf "$conf"' EXIT INT TERM
+echo "galnetix: http://127.0.0.1:$port/logon.aspx"
+wait -n $mono_pid $nginx_pid

@@ -1,0 +1,1 @@
+<%@ Application Inherits="galnetix.Global_asax" %>

@@ -1,0 +1,18 @@
+Imports galnetix
+
+''' <summary>
+''' The ;-separated switches that default.aspx and Dashboard.aspx pass to clsParam.
+''' </summary>
+Public Class ParamTests
+
+    <Fact>
+    Public Sub SwitchesTurnOnTheirFlagsAndNoTempDateTurnsOneOff()
+        Dim p As New clsParam
+        Assert.True(p.CheckCommandlineParameter("/dfs;/DTZ;/notempdate".Split(";"c)))
+        Assert.True(p.DisableFullDayAppointmentCheckfield)
+        Assert.True(p.DisableTimezone)
+        Assert.False(p.TempDatesAllowed)
+        Assert.False(p.HideTimezone)
+    End Sub
+
+End Class
