@@ -36,6 +36,8 @@ UTC=Etc/UTC
 TZ
 fi
 export TZDIR=$tzdir MONO_IOMAP=all GALNETIX_EXCHANGE_STORE=$store
+# The cloud portal stand-in (stubs/CloudPortal) is served below as a second application under /portal/.
+export GALNETIX_PORTAL_URL=${GALNETIX_PORTAL_URL:-http://127.0.0.1:$port/portal/}
 
 # A new store starts from the sample directory of the Exchange stand-in.
 if [ ! -d "$store" ] && [ -d "$root/stubs/Independentsoft.Exchange/SampleStore" ]; then
@@ -67,12 +69,19 @@ http {
       fastcgi_param SCRIPT_FILENAME \$document_root\$fastcgi_script_name;
       fastcgi_param PATH_INFO "";
     }
+    location /portal/ {
+      alias $root/stubs/CloudPortal/;
+      fastcgi_pass 127.0.0.1:$fport;
+      include /etc/nginx/fastcgi_params;
+      fastcgi_param SCRIPT_FILENAME \$request_filename;
+      fastcgi_param PATH_INFO "";
+    }
   }
 }
 NGINX
 
 cd "$root/src"
-fastcgi-mono-server4 "/applications=/:$root/src/" "/socket=tcp:127.0.0.1:$fport" /printlog=false &
+fastcgi-mono-server4 "/applications=/:$root/src/,/portal/:$root/stubs/CloudPortal/" "/socket=tcp:127.0.0.1:$fport" /printlog=false &
 mono_pid=$!
 nginx -c "$conf/nginx.conf" &
 nginx_pid=$!

@@ -210,7 +210,7 @@ Public Class CIUserHelper
         Try
             If Not item("memberOf") Is Nothing Then
                 ' Each group entry is stored as its JSON text.
-                retVal.MemberOf = (From m In item("memberOf") Select m.ToString).ToList
+                retVal.MemberOf = (From m In item("memberOf") Select s = m.ToString).ToList
             Else
                 retVal.MemberOf = New List(Of String)
             End If

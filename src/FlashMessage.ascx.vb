@@ -12,4 +12,16 @@ Public Class FlashMessage
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
     End Sub
 
+    Protected WithEvents lblFlash As Label
+
+    ''' <summary>
+    ''' Shows the stored message once, after the page's events may have set it, then removes it.
+    ''' </summary>
+    Private Sub FlashMessage_PreRender(sender As Object, e As EventArgs) Handles Me.PreRender
+        If Not Visible OrElse Session("flashmessage") Is Nothing Then Return
+        lblFlash.Text = HttpUtility.HtmlEncode(CStr(Session("flashmessage")))
+        lblFlash.CssClass = "flash-" & CStr(Session("flashtype"))
+        Session.Remove("flashmessage")
+    End Sub
+
 End Class

@@ -31,7 +31,7 @@ Public Module NameValueCollectionExtensions
     ''' Builds one name=value pair for each value and URL-encodes both sides. An empty collection
     ''' gives an empty string.
     ''' </summary>
-    Public Function ToQueryString(ByVal nvc As System.Collections.Specialized.NameValueCollection) As String
+    <System.Runtime.CompilerServices.Extension()> Public Function ToQueryString(ByVal nvc As System.Collections.Specialized.NameValueCollection) As String
         Dim list As New List(Of String)
 
         For Each key As Object In nvc

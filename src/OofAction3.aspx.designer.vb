@@ -119,7 +119,7 @@ Partial Public Class OofAction3Page
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents iFrameExternal As Global.System.Web.UI.HtmlControls.HtmlIframe
+    Protected WithEvents iFrameExternal As Global.System.Web.UI.HtmlControls.HtmlGenericControl
 
     '''<summary>
     '''pnlMessageInt control.
@@ -155,7 +155,7 @@ Partial Public Class OofAction3Page
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents iFrameInternal As Global.System.Web.UI.HtmlControls.HtmlIframe
+    Protected WithEvents iFrameInternal As Global.System.Web.UI.HtmlControls.HtmlGenericControl
 
     '''<summary>
     '''gbRecipient control.

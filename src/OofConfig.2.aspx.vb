@@ -291,8 +291,6 @@ Partial Public Class OofConfigPage
     '''</summary>
     Protected WithEvents RadWindowManager1 As Global.Telerik.Web.UI.RadWindowManager
 
-    Public Property Changed As Boolean
-
     ''' <summary>
     ''' Sends users who are not signed in to the logon page. On the first request it shows the
     ''' settings only to master administrators and prepares the fields. On every request it updates

@@ -404,7 +404,7 @@ Public Class UserResource
       Return success
     End If
 
-    Dim oRule As Rule = cWS.GetWLBRule(_user.Mail)
+    Dim oRule As clsWorkLifeBalanceReturn = cWS.GetWLBRule(_user.Mail)
     If oRule.IsExist = True Then
       success = cWS.DeleteWLBRule(_user.Mail)
       ' Rule wurde gelöscht, dann alles zurück verschieben, wobei die nicht markierten Elemente vorher filtern
@@ -1743,8 +1743,8 @@ Public Class UserResource
       End Try
 
       If (tz IsNot Nothing) Then
-        Dim StartDate As DateTime = appointment.StartTime
-        Dim EndDate As DateTime = appointment.EndTime
+        Dim oldStartDate As DateTime = appointment.StartTime
+        Dim oldEndDate As DateTime = appointment.EndTime
         Try
           Dim appointmentTimezone As TimeZoneInfo = TimeZoneInfo.FindSystemTimeZoneById(sTimezoneId)
           ' Start and end are wall clock in sTimezoneId and are converted to server local time. On
@@ -1761,8 +1761,8 @@ Public Class UserResource
         Catch ex As Exception
           Log.Debug("clsWebService->ServiceAppointmentCreate: " _
                               & "ERROR converting times from appointment timezone to local timezone. " & ex.Message)
-          appointment.StartTime = StartDate
-          appointment.EndTime = EndDate
+          appointment.StartTime = oldStartDate
+          appointment.EndTime = oldEndDate
         End Try
       End If
 
@@ -1893,8 +1893,8 @@ Public Class UserResource
     End Try
 
     If (tz IsNot Nothing) Then
-      Dim StartDate As DateTime = appointment.StartTime
-      Dim EndDate As DateTime = appointment.EndTime
+      Dim oldStartDate As DateTime = appointment.StartTime
+      Dim oldEndDate As DateTime = appointment.EndTime
       Try
         Dim appointmentTimezone As TimeZoneInfo = TimeZoneInfo.FindSystemTimeZoneById(sTimezoneId)
         If (TimeZoneInfo.Local.Id <> appointmentTimezone.Id) Then
@@ -1909,8 +1909,8 @@ Public Class UserResource
       Catch ex As Exception
         Log.Debug("clsWebService->ServiceAppointmentCreate: " _
                             & "ERROR converting times from appointment timezone to local timezone. " & ex.Message)
-        appointment.StartTime = StartDate
-        appointment.EndTime = EndDate
+        appointment.StartTime = oldStartDate
+        appointment.EndTime = oldEndDate
       End Try
     End If
 

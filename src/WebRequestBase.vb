@@ -45,7 +45,7 @@ Public MustInherit Class WebRequestBase(Of SoapClass As Class, SoapClientClass A
 	Protected sError As String = "error"
 
 	Private ReadOnly _localEdpoint As String = "https://localhost:44381/"
-	Private _mainEndpont As String = "https://portal.example/"
+	Private _mainEndpont As String = If(Environment.GetEnvironmentVariable("GALNETIX_PORTAL_URL"), If(ConfigurationManager.AppSettings("CloudPortalUrl"), "https://portal.example/"))
 
 	''' <summary>
 	''' Get the Link to the WebService per Web Request

@@ -137,25 +137,25 @@ Partial Public Class clsReplacements
             Case "info00"
                 ' info00 to info09 map to InfoArr items 0 to 9, so InfoArr must hold at least ten
                 ' entries before "info09" is asked for.
-                cUser.InfoArr.Item(0) = cUser.InfoArr.Item(0).ToLower
+                cUser.InfoArr(0) = cUser.InfoArr(0).ToLower
             Case "info01"
-                cUser.InfoArr.Item(1) = cUser.InfoArr.Item(1).ToLower
+                cUser.InfoArr(1) = cUser.InfoArr(1).ToLower
             Case "info02"
-                cUser.InfoArr.Item(2) = cUser.InfoArr.Item(2).ToLower
+                cUser.InfoArr(2) = cUser.InfoArr(2).ToLower
             Case "info03"
-                cUser.InfoArr.Item(3) = cUser.InfoArr.Item(3).ToLower
+                cUser.InfoArr(3) = cUser.InfoArr(3).ToLower
             Case "info04"
-                cUser.InfoArr.Item(4) = cUser.InfoArr.Item(4).ToLower
+                cUser.InfoArr(4) = cUser.InfoArr(4).ToLower
             Case "info05"
-                cUser.InfoArr.Item(5) = cUser.InfoArr.Item(5).ToLower
+                cUser.InfoArr(5) = cUser.InfoArr(5).ToLower
             Case "info06"
-                cUser.InfoArr.Item(6) = cUser.InfoArr.Item(6).ToLower
+                cUser.InfoArr(6) = cUser.InfoArr(6).ToLower
             Case "info07"
-                cUser.InfoArr.Item(7) = cUser.InfoArr.Item(7).ToLower
+                cUser.InfoArr(7) = cUser.InfoArr(7).ToLower
             Case "info08"
-                cUser.InfoArr.Item(8) = cUser.InfoArr.Item(8).ToLower
+                cUser.InfoArr(8) = cUser.InfoArr(8).ToLower
             Case "info09"
-                cUser.InfoArr.Item(9) = cUser.InfoArr.Item(9).ToLower
+                cUser.InfoArr(9) = cUser.InfoArr(9).ToLower
             Case "xData1"
                 ' Unlike InfoArr, xData starts at 1: "xData1" reads index 1 and "xData15" reads
                 ' index 15. Index 0 is never touched here, so xData must reach index 15.

@@ -5,18 +5,6 @@ Imports Independentsoft.Exchange
 
 Partial Public Class clsWebService
 
-    Public Property User As String
-
-    Public Property Password As String
-
-    Public Property Domain As String
-
-    Public Property UseWIAWebService As Boolean
-
-    Public Property CurrentServer As String
-
-    Private Property LastMailBox As String
-
     ''' <summary>
     ''' Prepares ewsService and ewsMailbox for sMailbox. Returns True or throws. On any failure
     ''' ewsService is set to Nothing and the error is rethrown with the mailbox in its text.

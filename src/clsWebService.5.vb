@@ -9,9 +9,6 @@ Imports Independentsoft.Exchange
 
 Partial Public Class clsWebService
 
-    Public Property User As String
-    Private Property LastMailBox As String
-
     ''' <summary>
     ''' Looks up a user in Active Directory through Exchange, then reads the matching contact.
     ''' If no contact is found, the cloud customer service is tried. Returns Nothing when every

@@ -4,10 +4,6 @@ Imports galnetix.Helper
 
 Partial Public Class clsWebService
 
-    Public Property User As String
-    Public Property Password As String
-    Public Property Domain As String
-
     ''' <summary>
     ''' Builds the main settings as one XML document with the passwords encrypted, then returns the
     ''' whole document in encrypted form.

@@ -19,8 +19,6 @@ Partial Public Class clsWebService
 
     ' Define the log object for this class. 
 
-    Const Tls12 = CType(&HC00, System.Net.SecurityProtocolType)
-
 
     ''' <summary>
     ''' Builds the service-account connection, or reuses the cached one if it still answers. Every

@@ -10,7 +10,7 @@ Public Module ActiveDirectoryExtensions
     ''' <summary>
     ''' everything into one
     ''' </summary>
-    Public Function ToCIUser(source As ADUser, mySettings As clsCISignSettings) As CIUser
+    <System.Runtime.CompilerServices.Extension()> Public Function ToCIUser(source As ADUser, mySettings As clsCISignSettings) As CIUser
         If source Is Nothing Then
             Return Nothing
         End If

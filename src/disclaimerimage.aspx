@@ -1,0 +1,1 @@
+<%@ Page AutoEventWireup="false" CodeBehind="OOTemplates.aspx.vb" Inherits="galnetix.DisclaimerImagePage" %>
