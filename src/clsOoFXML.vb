@@ -246,7 +246,7 @@ Public Class clsOoFXML
             writer.WriteEndElement()
 
             writer.WriteStartElement("Option")
-            writer.WriteAttributeString("oofl_CloudServerDomain", settings.INI_CloudServerDomain)
+            writer.WriteAttributeString("CloudServerDomain", settings.INI_CloudServerDomain)
             writer.WriteEndElement()
 
             writer.WriteStartElement("Option")
