@@ -167,9 +167,9 @@ Partial Public Class clsWebService
             Dim pList As New List(Of PropertyName)
             Dim exList As New List(Of ExtendedProperty)
             ' All ten property names are always set. Those beyond the last chunk get an empty
-            ' string, so readers always find ci-oof-0 to ci-oof-9.
+            ' string, so readers always find galveno-oof-0 to galveno-oof-9.
             For z As Integer = 0 To 9
-                pList.Add(New PropertyName("ci-oof-" & z.ToString, StandardPropertySet.PublicStrings, MapiPropertyType.String))
+                pList.Add(New PropertyName("galveno-oof-" & z.ToString, StandardPropertySet.PublicStrings, MapiPropertyType.String))
                 If z <= (settingsArray.Count - 1) Then
                     exList.Add(New ExtendedProperty(pList(z), settingsArray(z)))
                 Else

@@ -73,7 +73,7 @@ Partial Class OofConfigPage
                     btConnectPortal.Visible = False
                     btChangePortal.Visible = False
                 Else
-                    cbNoOwnAD.Checked = NoActiveDirectory
+                    cbNoOwnAD.Checked = mySettingsOof.INI_NoActiveDirectory
                 End If
                 NoExchange = mySettingsOof.INI_NoExchange
                 cbNoOwnExchange.Checked = NoExchange

@@ -24,7 +24,7 @@ Partial Public Class clsWebService
             wfolderId = GetWLBFolderID(sMailbox)
             Dim sendidbox As New Mailbox(sMailbox)
 
-            Dim rootFolderid As New StandardFolderId(StandardFolder.MailboxRoot, sendidbox)
+            Dim rootFolderid As New StandardFolderId(StandardFolder.MessageFolderRoot, sendidbox)
 
             If wfolderId IsNot Nothing Then
                 If ewsService.GetFolder(wfolderId) IsNot Nothing Then

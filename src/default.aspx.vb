@@ -984,7 +984,7 @@ Public Class DefaultPage
         gSettings.SelectedItemID = If(gvAppointments.SelectedValue, String.Empty)
     End Sub
 
-    <System.Web.Services.WebMethod>
+    <System.Web.Services.WebMethod(EnableSession:=True)>
     Public Shared Function showPreview(ByVal exchangeId As String, ByVal sMode As String) As String
         Select Case sMode.ToLower()
             Case "DisplayPreview".ToLower()
