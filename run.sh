@@ -44,7 +44,7 @@ if [ ! -d "$store" ] && [ -d "$root/stubs/Independentsoft.Exchange/SampleStore" 
   mkdir -p "$store" && cp -r "$root/stubs/Independentsoft.Exchange/SampleStore/." "$store/"
 fi
 
-conf=$(mktemp -d)
+conf=$(mktemp -d) && chmod 755 "$conf"
 cat > "$conf/nginx.conf" <<NGINX
 daemon off;
 worker_processes 1;
@@ -53,6 +53,8 @@ error_log $conf/error.log;
 events { worker_connections 256; }
 http {
   access_log off;
+  client_body_buffer_size 4m;
+  client_max_body_size 32m;
   client_body_temp_path $conf/body;
   fastcgi_temp_path $conf/fastcgi;
   proxy_temp_path $conf/proxy;

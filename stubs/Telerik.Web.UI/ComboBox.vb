@@ -36,8 +36,20 @@ Namespace Telerik.Web.UI
 
         Public Property Text As String = ""
         Public Property Value As String = ""
-        Public Property Selected As Boolean
         Public Property IsSeparator As Boolean
+
+        Private _selected As Boolean
+
+        ''' <summary>Selecting an item deselects the other items of its combo.</summary>
+        Public Property Selected As Boolean
+            Get
+                Return _selected
+            End Get
+            Set(value As Boolean)
+                _selected = value
+                If value AndAlso Owner IsNot Nothing Then Owner.Deselect(Me)
+            End Set
+        End Property
 
         Public Sub Remove()
             If Owner IsNot Nothing Then Owner.Remove(Me)
@@ -66,9 +78,16 @@ Namespace Telerik.Web.UI
             Return Me.FirstOrDefault(Function(i) i.Value = value)
         End Function
 
+        Friend Sub Deselect(except As RadComboBoxItem)
+            For Each i As RadComboBoxItem In Me
+                If i IsNot except Then i.Selected = False
+            Next
+        End Sub
+
         Protected Overrides Sub InsertItem(index As Integer, item As RadComboBoxItem)
             item.Owner = Me
             MyBase.InsertItem(index, item)
+            If item.Selected Then Deselect(item)
         End Sub
 
         Protected Overrides Sub SetItem(index As Integer, item As RadComboBoxItem)

@@ -288,8 +288,6 @@ Namespace Telerik.Web.UI
 
         Public Property ShowChooser As Boolean
 
-        Public Property Skin As String
-
         Public Function GetSkinChooser() As Control
             EnsureChildControls()
             Return _chooser
@@ -297,11 +295,12 @@ Namespace Telerik.Web.UI
 
         Protected Overrides Sub CreateChildControls()
             Controls.Clear()
+            ' Items first: adding the combo to the tree restores its items of the last request.
             _chooser = New RadComboBox() With {.ID = "SkinChooser"}
-            Controls.Add(_chooser)
             For Each s As String In {"Default", "Bootstrap", "Glow", "Material", "Metro", "MetroTouch", "Office2010Black", "Office2010Blue", "Office2010Silver", "Simple", "Sunset"}
                 _chooser.Items.Add(New RadComboBoxItem(s, s))
             Next
+            Controls.Add(_chooser)
         End Sub
 
         Protected Overrides Sub Render(writer As HtmlTextWriter)

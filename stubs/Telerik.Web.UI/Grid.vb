@@ -88,7 +88,8 @@ Namespace Telerik.Web.UI
         Friend Overridable Sub BindCell(cell As TableCell, dataItem As Object, culture As CultureInfo)
         End Sub
 
-        Friend Overridable Sub PrepareCell(cell As TableCell, enabled As Boolean)
+        ''' <summary>Sets render-time content of the cell (command buttons).</summary>
+        Friend Overridable Sub PrepareCell(cell As TableCell, grid As RadGrid, itemIndex As Integer)
         End Sub
 
         Private ReadOnly Property IsTrackingViewState As Boolean Implements IStateManager.IsTrackingViewState
@@ -214,16 +215,8 @@ Namespace Telerik.Web.UI
             End Get
         End Property
 
-        Friend Overrides Sub InitializeCell(cell As TableCell, item As GridItem)
-            cell.Controls.Add(New Button() With {.CommandName = CommandName, .CausesValidation = False, .UseSubmitBehavior = True})
-        End Sub
-
-        Friend Overrides Sub PrepareCell(cell As TableCell, enabled As Boolean)
-            Dim b As Button = cell.Controls.OfType(Of Button)().FirstOrDefault()
-            If b Is Nothing Then Return
-            b.Text = ButtonText
-            b.Enabled = enabled
-            If ConfirmText <> "" Then b.OnClientClick = "return confirm('" & HttpUtility.JavaScriptStringEncode(ConfirmText) & "');"
+        Friend Overrides Sub PrepareCell(cell As TableCell, grid As RadGrid, itemIndex As Integer)
+            cell.Text = grid.CommandButton(CommandName, itemIndex, ButtonText, ConfirmText)
         End Sub
     End Class
 
@@ -373,7 +366,6 @@ Namespace Telerik.Web.UI
         Item
         EditFormItem
         CommandItem
-        NoRecordsItem
     End Enum
 
     ''' <summary>A row of the grid (naming container of its cells' controls).</summary>
@@ -599,7 +591,7 @@ Namespace Telerik.Web.UI
     <ParseChildren(True), PersistChildren(False)>
     Public Class RadGrid
         Inherits DataBoundControl
-        Implements INamingContainer
+        Implements INamingContainer, IPostBackDataHandler, IPostBackEventHandler
 
         Public Event NeedDataSource As EventHandler
         Public Event ItemDataBound As GridItemEventHandler
@@ -813,15 +805,11 @@ Namespace Telerik.Web.UI
             For Each col As GridColumn In columns
                 Dim cell As New TableHeaderCell()
                 _header.Cells.Add(cell)
-                cell.Controls.Add(New Literal())
-                cell.Controls.Add(New Button() With {.CommandName = "Sort", .CommandArgument = col.SortField, .CausesValidation = False})
             Next
 
             _commandItem = New GridItem(Me, -1, GridItemType.CommandItem) With {.ID = "c"}
             Controls.Add(_commandItem)
-            Dim addCell As New TableCell()
-            _commandItem.Cells.Add(addCell)
-            addCell.Controls.Add(New Button() With {.CommandName = "InitInsert", .Text = "Add new record", .CausesValidation = False})
+            _commandItem.Cells.Add(New TableCell())
 
             If _tableView.IsItemInserted Then AddFormItem(-1, Nothing, binding)
 
@@ -877,6 +865,49 @@ Namespace Telerik.Web.UI
 #End Region
 
 #Region "Commands"
+
+        ' The grid's own buttons post "<command>$<item index or column index>" under the grid's name, so
+        ' their commands reach the rows present after the page's Load (also when it rebound the grid).
+        Private _postedCommand As String
+
+        Friend Function CommandButton(commandName As String, index As Integer, text As String, confirmText As String) As String
+            Dim sb As New System.Text.StringBuilder("<button type=""submit""")
+            sb.Append(" name=""").Append(HttpUtility.HtmlAttributeEncode(UniqueID)).Append("""")
+            sb.Append(" value=""").Append(HttpUtility.HtmlAttributeEncode(commandName & "$" & index.ToString(CultureInfo.InvariantCulture))).Append("""")
+            If Not IsEnabled Then sb.Append(" disabled=""disabled""")
+            If confirmText <> "" Then sb.Append(" onclick=""").Append(HttpUtility.HtmlAttributeEncode("return confirm('" & HttpUtility.JavaScriptStringEncode(confirmText) & "');")).Append("""")
+            Return sb.Append(">").Append(HttpUtility.HtmlEncode(text)).Append("</button>").ToString()
+        End Function
+
+        Private Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
+            Dim posted As String = postCollection(UniqueID)
+            If Not String.IsNullOrEmpty(posted) AndAlso posted.Contains("$") AndAlso Page IsNot Nothing Then
+                _postedCommand = posted
+                Page.RegisterRequiresRaiseEvent(Me)
+            End If
+            Return False
+        End Function
+
+        Private Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
+        End Sub
+
+        Private Sub RaisePostBackEvent(eventArgument As String) Implements IPostBackEventHandler.RaisePostBackEvent
+            If _postedCommand Is Nothing Then Return
+            Dim cut As Integer = _postedCommand.LastIndexOf("$"c)
+            Dim name As String = _postedCommand.Substring(0, cut)
+            Dim index As Integer
+            If Not Integer.TryParse(_postedCommand.Substring(cut + 1), NumberStyles.Integer, CultureInfo.InvariantCulture, index) Then Return
+            EnsureChildControls()
+            If String.Equals(name, "Sort", StringComparison.OrdinalIgnoreCase) Then
+                If index < 0 OrElse index >= _tableView.Columns.Count Then Return
+                HandleCommand(_header, Me, New CommandEventArgs(name, _tableView.Columns(index).SortField))
+            ElseIf index < 0 Then
+                HandleCommand(_commandItem, Me, New CommandEventArgs(name, ""))
+            Else
+                Dim item As GridDataItem = _items.FirstOrDefault(Function(i) i.ItemIndex = index)
+                If item IsNot Nothing Then HandleCommand(item, Me, New CommandEventArgs(name, ""))
+            End If
+        End Sub
 
         Friend Sub HandleCommand(item As GridItem, source As Object, args As CommandEventArgs)
             Dim name As String = args.CommandName
@@ -959,11 +990,7 @@ Namespace Telerik.Web.UI
                     Dim cell As TableCell = _header.Cells(i)
                     cell.Visible = columns(i).Visible
                     Dim sortable As Boolean = AllowSorting AndAlso columns(i).SortField <> "" AndAlso TypeOf columns(i) IsNot GridButtonColumn
-                    Dim b As Button = CType(cell.Controls(1), Button)
-                    b.Text = columns(i).HeaderText
-                    b.Enabled = IsEnabled
-                    b.Visible = sortable
-                    CType(cell.Controls(0), Literal).Text = If(sortable, "", HttpUtility.HtmlEncode(columns(i).HeaderText))
+                    cell.Text = If(sortable, CommandButton("Sort", i, columns(i).HeaderText, ""), HttpUtility.HtmlEncode(columns(i).HeaderText))
                 Next
                 _header.RenderControl(writer)
             End If
@@ -977,7 +1004,7 @@ Namespace Telerik.Web.UI
                 ElseIf item.Cells.Count = columns.Count Then
                     For i As Integer = 0 To columns.Count - 1
                         item.Cells(i).Visible = columns(i).Visible
-                        columns(i).PrepareCell(item.Cells(i), IsEnabled)
+                        columns(i).PrepareCell(item.Cells(i), Me, item.ItemIndex)
                     Next
                 End If
                 If item.ItemIndex = selected AndAlso TypeOf item Is GridDataItem Then item.CssClass = (item.CssClass & " selected").Trim()
@@ -997,7 +1024,7 @@ Namespace Telerik.Web.UI
 
         Private Sub RenderCommandItem(writer As HtmlTextWriter, span As Integer)
             _commandItem.Cells(0).ColumnSpan = span
-            CType(_commandItem.Cells(0).Controls(0), Button).Enabled = IsEnabled
+            _commandItem.Cells(0).Text = CommandButton("InitInsert", -1, "Add new record", "")
             _commandItem.RenderControl(writer)
         End Sub
 
