@@ -8,34 +8,10 @@ fport=${FASTCGI_PORT:-$((port + 1000))}
 store=${GALNETIX_EXCHANGE_STORE:-$root/src/App_Data/ExchangeStore}
 [ "${NO_BUILD:-}" = 1 ] || dotnet build "$root/galnetix.sln" -nologo -v:q
 
-# Windows time-zone ids (used by the code and the data) beside the IANA ones, for Mono's TZDIR.
-tzdir=${TZDIR_GALNETIX:-/tmp/galnetix-zoneinfo}
-if [ ! -e "$tzdir/W. Europe Standard Time" ]; then
-  mkdir -p "$tzdir"
-  for f in /usr/share/zoneinfo/*; do ln -sfn "$f" "$tzdir/$(basename "$f")"; done
-  while IFS='=' read -r win iana; do ln -sfn "/usr/share/zoneinfo/$iana" "$tzdir/$win"; done <<'TZ'
-W. Europe Standard Time=Europe/Berlin
-Central Europe Standard Time=Europe/Budapest
-Central European Standard Time=Europe/Warsaw
-Romance Standard Time=Europe/Paris
-GMT Standard Time=Europe/London
-Greenwich Standard Time=Atlantic/Reykjavik
-E. Europe Standard Time=Europe/Chisinau
-FLE Standard Time=Europe/Kiev
-GTB Standard Time=Europe/Bucharest
-Russian Standard Time=Europe/Moscow
-Eastern Standard Time=America/New_York
-Central Standard Time=America/Chicago
-Mountain Standard Time=America/Denver
-Pacific Standard Time=America/Los_Angeles
-China Standard Time=Asia/Shanghai
-Tokyo Standard Time=Asia/Tokyo
-India Standard Time=Asia/Kolkata
-AUS Eastern Standard Time=Australia/Sydney
-UTC=Etc/UTC
-TZ
-fi
-export TZDIR=$tzdir MONO_IOMAP=all GALNETIX_EXCHANGE_STORE=$store
+. "$root/host-env.sh"
+export GALNETIX_EXCHANGE_STORE=$store
+# Mail goes to the pickup folder that web.config names (system.net/mailSettings): no server needed.
+mkdir -p /tmp/galnetix-mail
 # The cloud portal stand-in (stubs/CloudPortal) is served below as a second application under /portal/.
 export GALNETIX_PORTAL_URL=${GALNETIX_PORTAL_URL:-http://127.0.0.1:$port/portal/}
 

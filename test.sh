@@ -5,7 +5,7 @@ root=$(cd "$(dirname "$0")" && pwd)
 cd "$root"
 dotnet build galnetix.sln -nologo -v:q || { echo "0 passed, 1 failed"; exit 1; }
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
-export MONO_IOMAP=all TZDIR=${TZDIR:-/tmp/galnetix-zoneinfo}
+. "$root/host-env.sh"
 out=$(mktemp)
 mono "$runner" tests/galnetix.Tests/bin/Debug/net48/galnetix.Tests.dll -noappdomain -parallel none 2>&1 | tee "$out"
 rc=${PIPESTATUS[0]}
