@@ -35,6 +35,7 @@ Partial Public Class OofConfigPage
             mySettingsOof.INI_CloudUAO = cbUseOauth.Checked
             .UseOauth = cbUseOauth.Checked
             .IsCIPVerified = cbIsCIPVerified.Checked
+            mySettingsOof.INI_CloudISV = cbIsCIPVerified.Checked
             .CustomerID = tbCustomerID.Text
 
             mySettingsOof.INI_CloudMode = cbCloudMode.Checked
@@ -312,7 +313,7 @@ Partial Public Class OofConfigPage
         If cbIsCIPVerified.Checked = True Then
             btConnectPortal.Enabled = Not cbIsCIPVerified.Checked
         Else
-            btConnectPortal.Enabled = False
+            btConnectPortal.Enabled = True
         End If
 
         colExchangeServer.Visible = Not cbNoOwnExchange.Checked
@@ -410,9 +411,9 @@ Partial Public Class OofConfigPage
 
                 Log.Debug("Appointment: {0} {1} {2}", myAppi.SAMAccountName, myAppi.From, myAppi.To)
 
-                ' Appointments whose account is missing from Active Directory, or has no mail
-                ' address, are logged and skipped.
-                Dim xuser As OofUser = myADcontroller.GetUserBysAMAccountName(myAppi.SAMAccountName)
+                ' Appointments whose account is not found, or has no mail address, are logged and
+                ' skipped.
+                Dim xuser As OofUser = UserFromAnyWhere.Instance.GetUserBysAmAccountName(myAppi.SAMAccountName)
 
 
                 If xuser IsNot Nothing Then

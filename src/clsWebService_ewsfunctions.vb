@@ -452,7 +452,7 @@ Partial Public Class clsWebService
 
     Public Function DeleteWLBRule(sMailbox As String) As Boolean
         Log.Trace("DeleteDelegate over BGW")
-        DoWorkDeleteWLB(sMailbox)
+        Return DoWorkDeleteWLB(sMailbox)
     End Function
 
     Private Delegate Function WorkWLBDelete(ByVal arg As String) As Boolean
@@ -516,6 +516,7 @@ Partial Public Class clsWebService
                     ewsService.DeleteRule(ruleIdentifier)
                 End If
             Next
+            Return True
 
         Catch ex As Exception
         End Try

@@ -25,4 +25,15 @@
         <telerik:RadButton ID="StandardTextButton" runat="server" Text="Standard text" CausesValidation="false" />
     </div>
     <div><asp:TextBox ID="tbText" runat="server" TextMode="MultiLine" Rows="10" Columns="80" /></div>
+    <script>
+        // A variable picked in either AutoText list (index 0 is the list's label) is put into the body at the caret.
+        document.querySelectorAll('[id$="RadComboBox1_Input"], [id$="RadComboBox2_Input"]').forEach(function (list) {
+            list.addEventListener('change', function () {
+                var body = document.querySelector('[id$="BodyTextBox"]'), at = body.selectionStart;
+                if (list.selectedIndex < 1) return;
+                body.value = body.value.slice(0, at) + list.options[list.selectedIndex].text.trim() + body.value.slice(body.selectionEnd);
+                list.selectedIndex = 0;
+            });
+        });
+    </script>
 </asp:Content>

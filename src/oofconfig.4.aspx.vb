@@ -24,8 +24,7 @@ Partial Public Class OofConfigPage
 
     ''' <summary>
     ''' Links the portal with the customer ID and web code. On success both fields are locked, so
-    ''' the verified pair can only change through the Change button. The connect button stays
-    ''' disabled whatever the result.
+    ''' the verified pair can only change through the Change button.
     ''' </summary>
     Private Sub btConnectPortal_Click(sender As Object, e As EventArgs) Handles btConnectPortal.Click
         Log.Info("Connect Portal...")
@@ -47,6 +46,8 @@ Partial Public Class OofConfigPage
     Private Sub btChangePortal_Click(sender As Object, e As EventArgs) Handles btChangePortal.Click
         cbIsCIPVerified.Checked = False
         tbWebCode.Text = ""
+        tbCustomerID.Enabled = True
+        tbWebCode.Enabled = True
         CheckButtonState()
         btChangePortal.Enabled = False
     End Sub
