@@ -49,7 +49,11 @@ Namespace Telerik.Web.UI
                 writer.RenderEndTag()
                 writer.Write(" ")
             End If
+            ' No indentation inside a textarea: the browser would post it back as part of the text.
+            Dim indent As Integer = writer.Indent
+            writer.Indent = 0
             MyBase.Render(writer)
+            writer.Indent = indent
         End Sub
     End Class
 
