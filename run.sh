@@ -10,8 +10,6 @@ store=${GALNETIX_EXCHANGE_STORE:-$root/src/App_Data/ExchangeStore}
 
 . "$root/host-env.sh"
 export GALNETIX_EXCHANGE_STORE=$store
-# Mail goes to the pickup folder that web.config names (system.net/mailSettings): no server needed.
-mkdir -p /tmp/galnetix-mail
 # The cloud portal stand-in (stubs/CloudPortal) is served below as a second application under /portal/.
 export GALNETIX_PORTAL_URL=${GALNETIX_PORTAL_URL:-http://127.0.0.1:$port/portal/}
 
@@ -63,6 +61,9 @@ fastcgi-mono-server4 "/applications=/:$root/src/,/portal/:$root/stubs/CloudPorta
 mono_pid=$!
 nginx -c "$conf/nginx.conf" &
 nginx_pid=$!
-trap 'kill $nginx_pid $mono_pid 2>/dev/null; wait 2>/dev/null; rm -rf "$conf"' EXIT INT TERM
+# Mail (web.config: SMTP on 127.0.0.1:2525) is written as files into /tmp/galnetix-mail.
+mono "$root/stubs/SmtpPickup/bin/SmtpPickup.exe" 2525 /tmp/galnetix-mail &
+smtp_pid=$!
+trap 'kill $nginx_pid $mono_pid $smtp_pid 2>/dev/null; wait 2>/dev/null; rm -rf "$conf"' EXIT INT TERM
 echo "galnetix: http://127.0.0.1:$port/logon.aspx"
 wait -n $mono_pid $nginx_pid

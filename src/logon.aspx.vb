@@ -25,7 +25,15 @@ Public Class LogonPage
 
         ' The user is set before the settings are read, so that ReadSettings finds the user's
         ' entry in the users table (isMaster, isSuperMaster, UserShowOnlyThisGrp).
-        Dim user As OofUser = UserFromAnyWhere.Instance.GetUserBysAmAccountName(login)
+        Dim user As OofUser = Nothing
+        Try
+            user = UserFromAnyWhere.Instance.GetUserBysAmAccountName(login)
+        Catch ex As Exception
+            ' As ReadSettings does: the error page shows the error and, on "access denied", asks
+            ' for the mailbox password.
+            Session("error") = ex.Message
+            Response.Redirect("errorpage.aspx", True)
+        End Try
         If user Is Nothing OrElse String.IsNullOrEmpty(user.Mail) Then
             lblMessage.Text = clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.UserNotFound)
             Return

@@ -15,4 +15,15 @@ Public Class ParamTests
         Assert.False(p.HideTimezone)
     End Sub
 
+    <Fact>
+    Public Sub ProgramPathIsSkippedOnlyFirstAndServerKeepsItsValue()
+        Dim p As New clsParam
+        p.CheckCommandlineParameter({"/server:first.exe", "/deleteforwarduser"})
+        Assert.Equal("", p.OtherServer)
+        Assert.True(p.DeleteForwardUser)
+        Assert.True(p.UnCheckMessageToRecipientTooAndDisable)
+        p.CheckCommandlineParameter({"/debug", "/Server:Mail.Example.exe"})
+        Assert.Equal("Mail.Example.exe", p.OtherServer)
+    End Sub
+
 End Class

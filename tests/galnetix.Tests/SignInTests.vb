@@ -29,4 +29,31 @@ Public Class SignInTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AccessDeniedLeadsToTheErrorPageWhichStoresTheNewPassword()
+        Dim directoryFile As String = Path.Combine(_site.Store, "directory.xml")
+        Dim settingsFile As String = Path.Combine(_site.Root, "src", "App_Data", "galveno-oof.xml")
+        Dim directoryBefore As String = File.ReadAllText(directoryFile)
+        Dim settingsBefore As Byte() = File.ReadAllBytes(settingsFile)
+        Try
+            File.WriteAllText(directoryFile, directoryBefore.Replace("<password>Service1!</password>", "<password>Changed1!</password>"))
+            Using s As New WebSession(_site.BaseUrl)
+                s.Get("logon.aspx")
+                s.SetField("txtLogin", "anna")
+                s.Click("btnLogin")
+                Assert.EndsWith("/errorpage.aspx", s.Url.AbsolutePath)
+                Assert.Contains("Please type in password for mailbox and save", s.Html)
+
+                s.SetField("txtPwd", "Changed1!")
+                s.Click("btnSave")
+                Assert.EndsWith("/logon.aspx", s.Url.AbsolutePath)
+            End Using
+            Dim stored As clsTorriLorSettings = clsOoFXML.XMLReaderOof(settingsFile)
+            Assert.Equal("Changed1!", New CryptEncrypt().PassWord_EnCrypt(stored.INI_CloudServerPass))
+        Finally
+            File.WriteAllText(directoryFile, directoryBefore)
+            File.WriteAllBytes(settingsFile, settingsBefore)
+        End Try
+    End Sub
+
 End Class

@@ -17,6 +17,8 @@ Public Class WebSession
     Private _buttons As New Dictionary(Of String, String)
     Private _checks As New Dictionary(Of String, String)
 
+    ''' <summary>The visitor's cookies (the site marks its own Secure; a test may hand one back as a browser over https does).</summary>
+    Public ReadOnly Property Cookies As New CookieContainer
     Public Property Url As Uri
     Public Property Status As HttpStatusCode
     Public Property Html As String = ""
@@ -25,7 +27,7 @@ Public Class WebSession
 
     Public Sub New(baseUrl As Uri)
         Url = baseUrl
-        _client = New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer, .AllowAutoRedirect = False}) With {.Timeout = TimeSpan.FromSeconds(120)}
+        _client = New HttpClient(New HttpClientHandler With {.CookieContainer = Cookies, .AllowAutoRedirect = False}) With {.Timeout = TimeSpan.FromSeconds(120)}
         _client.DefaultRequestHeaders.ExpectContinue = False
     End Sub
 
