@@ -14,14 +14,6 @@ Public Class GroupsSubjectsTemplatesTests
         _site = site
     End Sub
 
-    Private Function SignIn(login As String) As WebSession
-        Dim s As New WebSession(_site.BaseUrl)
-        s.Get("logon.aspx")
-        s.SetField("txtLogin", login)
-        s.Click("btnLogin")
-        Return s
-    End Function
-
     ''' <summary>The cells of each grid row (decoded), in the order shown.</summary>
     Private Shared Function Rows(s As WebSession) As List(Of String())
         Return Regex.Matches(s.Html, "<tr id=""[^""]*_Grid_r\d+""[^>]*>(.*?)</tr>", RegexOptions.Singleline).Cast(Of Match).
@@ -50,7 +42,7 @@ Public Class GroupsSubjectsTemplatesTests
     <Fact>
     Public Sub GroupIsInsertedEditedAndDeletedInTheGroupsContact()
         Dim name As String = "R&D ""Ops"" " & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OoFGroups.aspx")
             s.Click("AddButton")
             Assert.Contains("<option value=""Sales"">", s.Html) ' from the customer's ad_groups_msgraph.json
@@ -60,7 +52,7 @@ Public Class GroupsSubjectsTemplatesTests
             s.Check("openEndCheckBox")
             s.Click("UpdateButton")
         End Using
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OoFGroups.aspx")
             Dim row As Integer = RowOf(s, name)
             Assert.Equal({name, "50", "Standard.htm", "True"}, Rows(s)(row).Take(4))
@@ -68,13 +60,13 @@ Public Class GroupsSubjectsTemplatesTests
             s.SetField("SearchForComboBox", "100")
             s.Click("UpdateButton")
         End Using
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OoFGroups.aspx")
             Dim row As Integer = RowOf(s, name)
             Assert.Equal("100", Rows(s)(row)(1))
             s.Click("Grid", "Delete$" & row)
         End Using
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OoFGroups.aspx")
             Assert.Equal(-1, RowOf(s, name))
         End Using
@@ -84,7 +76,7 @@ Public Class GroupsSubjectsTemplatesTests
     <Fact>
     Public Sub SubjectIsInsertedEditedMadeDefaultOfferedOnOofActionAndDeleted()
         Dim id As String = Guid.NewGuid().ToString("N").Substring(0, 8)
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OofConfig.aspx")
             s.SetField("cbLng", "EN")
             s.Click("bnSubjectList")
@@ -103,7 +95,7 @@ Public Class GroupsSubjectsTemplatesTests
             s.Click("bnDefaultOK")
 
             ' Another user's new absence offers the subject and preselects the default.
-            Using anna As WebSession = SignIn("anna")
+            Using anna As WebSession = _site.SignIn("anna")
                 anna.Click("btnNew")
                 Assert.EndsWith("/OofAction.aspx", anna.Url.AbsolutePath)
                 Assert.Contains("<option value=""Seminar " & id & """>", anna.Html)
@@ -121,7 +113,7 @@ Public Class GroupsSubjectsTemplatesTests
     <Fact>
     Public Sub TemplateIsListedPreviewedOpenedForEditingAndDeleted()
         Dim id As String = Guid.NewGuid().ToString("N").Substring(0, 8)
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             Dim name As String = NewTemplate(s, "Grüße Äste Öl " & id, "<p>Hello <b>" & id & "</b></p>")
             Assert.Equal("Gruesse-Aeste-Oel-" & id & ".htm", name)
             Assert.EndsWith("/OOFTemplates.aspx", s.Url.AbsolutePath)
@@ -143,7 +135,7 @@ Public Class GroupsSubjectsTemplatesTests
     <Fact>
     Public Sub EditorOffersVariablesTogglesSourceLoadsStandardTextSavesAndCancels()
         Dim id As String = Guid.NewGuid().ToString("N").Substring(0, 8)
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             Dim name As String = NewTemplate(s, "Editor-" & id, "<p>Old</p>")
             s.Get("disclaimereditor.aspx?oofName=" & name)
             Assert.Contains("<h2>Edit template</h2>", s.Html)
@@ -176,7 +168,7 @@ Public Class GroupsSubjectsTemplatesTests
             s.Check("chkAllowTemplateInDate")
             s.Click("bnSave")
             Try
-                Using carla As WebSession = SignIn("carla")
+                Using carla As WebSession = _site.SignIn("carla")
                     carla.Click("btnNew")
                     carla.Click("btnGetTemplate")
                     carla.SetField("cboTemplates", name)

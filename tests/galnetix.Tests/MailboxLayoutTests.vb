@@ -16,14 +16,6 @@ Public Class MailboxLayoutTests
         _site = site
     End Sub
 
-    Private Function SignIn(login As String) As WebSession
-        Dim s As New WebSession(_site.BaseUrl)
-        s.Get("logon.aspx")
-        s.SetField("txtLogin", login)
-        s.Click("btnLogin")
-        Return s
-    End Function
-
     ' The text of the element whose id ends with the control's ID.
     Private Shared Function Text(s As WebSession, id As String) As String
         Dim m As Match = Regex.Match(s.Html, "id=""[^""]*_" & id & """[^>]*>([^<]*)<")
@@ -49,7 +41,7 @@ Public Class MailboxLayoutTests
 
     ' An absence of today for the user, through the wizard; refused only when one overlaps already.
     Private Sub AbsenceToday(login As String)
-        Using s As WebSession = SignIn(login)
+        Using s As WebSession = _site.SignIn(login)
             s.Click("btnNew")
             s.SetField("cboSubject", "Vacation")
             s.Click("btnSave")
@@ -65,7 +57,7 @@ Public Class MailboxLayoutTests
     <Fact>
     Public Sub DashboardListsTodaysAbsenceOfAUser()
         AbsenceToday("carla")
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("Dashboard.aspx")
             Dim row As Match = Regex.Match(s.Html, "<tr id=""[^""]*gvAppointments_r\d+""[^>]*>(?:(?!</tr>).)*carla@galnetix\.test(?:(?!</tr>).)*</tr>", RegexOptions.Singleline)
             Assert.True(row.Success, "no row of carla on the dashboard")
@@ -80,7 +72,7 @@ Public Class MailboxLayoutTests
         AbsenceToday("carla")
         Dim id As String = Mailbox("oofservice@galnetix.test").Root.Element("items").Elements("item").
             First(Function(i) i.Attribute("type").Value = "Appointment" AndAlso i.Elements("p").Any(Function(p) p.Attribute("n").Value = "Subject" AndAlso p.Value = "carla@galnetix.test")).Attribute("id").Value
-        Using s As WebSession = SignIn("carla")
+        Using s As WebSession = _site.SignIn("carla")
             Using client As New Http.HttpClient(New Http.HttpClientHandler With {.CookieContainer = s.Cookies})
                 Dim answer As String = client.PostAsync(New Uri(_site.BaseUrl, "default.aspx/showPreview"),
                     New Http.StringContent("{""exchangeId"":""" & id & """,""sMode"":""SetGroup""}", System.Text.Encoding.UTF8, "application/json")).Result.Content.ReadAsStringAsync().Result
@@ -99,7 +91,7 @@ Public Class MailboxLayoutTests
 
     <Fact>
     Public Sub AddressListReturnsTheChosenMailToTheAccessTableOrNothingOnCancel()
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OofUsers2.aspx")
             s.SetField("cbNewUser", "<Select user...>")
             s.PostBack("cbNewUser")
@@ -121,7 +113,7 @@ Public Class MailboxLayoutTests
 
     <Fact>
     Public Sub OtherMailboxAdminSwitchesAndCancelsAUserOpensAMailboxOfTheDelegates()
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OofActionOM.aspx")
             s.SetField("tbSearchFor", "b")
             s.Click("btnSearch")
@@ -137,11 +129,11 @@ Public Class MailboxLayoutTests
             Assert.Equal("admin@galnetix.test", NavUser(s))
         End Using
         ' User view: the delegates Exchange keeps for the own mailbox (ben for anna, none for ben).
-        Using s As WebSession = SignIn("ben")
+        Using s As WebSession = _site.SignIn("ben")
             s.Get("OofActionOM.aspx")
             Assert.DoesNotContain("anna@galnetix.test", s.Html)
         End Using
-        Using s As WebSession = SignIn("anna")
+        Using s As WebSession = _site.SignIn("anna")
             s.Get("OofActionOM.aspx")
             s.Click("gvForwardUser", "Select$0")
             s.Click("btnAccept")
@@ -152,7 +144,7 @@ Public Class MailboxLayoutTests
 
     <Fact>
     Public Sub WorkLifeBalanceFolderMovesAndRuleAsExchangeThenHoldsThem()
-        Using s As WebSession = SignIn("ben")
+        Using s As WebSession = _site.SignIn("ben")
             s.Click("btnNew")
             ' OofAction2's bnWLBView shows only with the WLB option on; the page needs the started absence.
             s.Get("OofWLB.aspx")
@@ -203,7 +195,7 @@ Public Class MailboxLayoutTests
 
     <Fact>
     Public Sub AboutShowsTheVersionAndCancelGoesToTheStartPage()
-        Using s As WebSession = SignIn("anna")
+        Using s As WebSession = _site.SignIn("anna")
             s.Get("About.aspx")
             Assert.Contains("Local Version: 6.0.78", s.Html)
             s.Click("btnCancel")
@@ -215,7 +207,7 @@ Public Class MailboxLayoutTests
     <Fact>
     Public Sub FeedbackFormSendsAMailWithTheUsersText()
         Dim text As String = "Feedback " & Guid.NewGuid().ToString("N")
-        Using s As WebSession = SignIn("carla")
+        Using s As WebSession = _site.SignIn("carla")
             s.SetField("FeedbackSubjectTextbox", "Test")
             s.SetField("FeedbackMessageTextbox", text)
             s.Click("FeedbackSendButton")
@@ -236,7 +228,7 @@ Public Class MailboxLayoutTests
 
     <Fact>
     Public Sub LanguageSwitchSetsTheCookieAndTheTexts()
-        Using s As WebSession = SignIn("anna")
+        Using s As WebSession = _site.SignIn("anna")
             ReturnLanguageCookie(s)
             s.SetField("RadCbLang", "de")
             s.PostBack("RadCbLang")

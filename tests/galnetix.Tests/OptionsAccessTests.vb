@@ -16,14 +16,6 @@ Public Class OptionsAccessTests
         _site = site
     End Sub
 
-    Private Function SignIn(login As String) As WebSession
-        Dim s As New WebSession(_site.BaseUrl)
-        s.Get("logon.aspx")
-        s.SetField("txtLogin", login)
-        s.Click("btnLogin")
-        Return s
-    End Function
-
     Private Function SettingsFile() As String
         Return Path.Combine(_site.Root, "src", "App_Data", "galveno-oof.xml")
     End Function
@@ -44,7 +36,7 @@ Public Class OptionsAccessTests
     End Function
 
     Private Function IsAdmin(login As String) As Boolean
-        Using s As WebSession = SignIn(login)
+        Using s As WebSession = _site.SignIn(login)
             s.Get("OofConfig.aspx")
             Return Field(s, "tbEWSMail") IsNot Nothing
         End Using
@@ -66,7 +58,7 @@ Public Class OptionsAccessTests
         Dim original As Byte() = File.ReadAllBytes(SettingsFile())
         Dim name As String = "Help " & Guid.NewGuid().ToString("N").Substring(0, 8)
         Try
-            Using s As WebSession = SignIn("admin")
+            Using s As WebSession = _site.SignIn("admin")
                 s.Get("OofConfig.aspx")
                 Assert.Equal("oofservice@galnetix.test", Field(s, "tbEWSMail"))
                 Assert.Equal("on", Field(s, "cbNoOwnAD"))
@@ -75,7 +67,7 @@ Public Class OptionsAccessTests
                 s.Click("bnSave")
                 Assert.EndsWith("/default.aspx", s.Url.AbsolutePath)
             End Using
-            Using s As WebSession = SignIn("admin")
+            Using s As WebSession = _site.SignIn("admin")
                 s.Get("OofConfig.aspx")
                 Assert.Equal(name, Field(s, "txtName"))
                 Assert.Null(Field(s, "cbNoOwnAD"))
@@ -94,7 +86,7 @@ Public Class OptionsAccessTests
     Public Sub SaveWithoutValidServiceMailboxShowsTheAlertAndSavesNothing(mailbox As String)
         Dim before As Byte() = File.ReadAllBytes(SettingsFile())
         Dim name As String = "Help " & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OofConfig.aspx")
             s.SetField("txtName", name)
             s.SetField("tbEWSMail", mailbox)
@@ -103,7 +95,7 @@ Public Class OptionsAccessTests
             Assert.Contains("Invalid eMail Adress", s.Html)
         End Using
         Assert.Equal(before, File.ReadAllBytes(SettingsFile()))
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OofConfig.aspx")
             Assert.NotEqual(name, Field(s, "txtName"))
         End Using
@@ -111,7 +103,7 @@ Public Class OptionsAccessTests
 
     <Fact>
     Public Sub NavigationButtonsReachGroupsTemplatesUsersAndSubjects()
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             For Each target As String() In {({"rbConfigGroups", "/OoFGroups.aspx"}), ({"rbConfigTemplates", "/OoFTemplates.aspx"}), ({"rbConfigUsers", "/OofUsers2.aspx"})}
                 s.Get("OofConfig.aspx")
                 s.Click(target(0))
@@ -147,7 +139,7 @@ Public Class OptionsAccessTests
         End Try
 
         Try
-            Using s As WebSession = SignIn("admin")
+            Using s As WebSession = _site.SignIn("admin")
                 s.Get("OofConfig.aspx")
                 s.Check("chkSetPublic")
                 s.SetField("txtPublic", folder)
@@ -173,7 +165,7 @@ Public Class OptionsAccessTests
     <Fact>
     Public Sub AccessTableChangesWhoIsAdminOnTheNextSignIn()
         Assert.False(IsAdmin("carla"))
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OofUsers2.aspx")
             s.SetField("cbNewUser", "carla")
             s.Click("bnAddUser")
@@ -191,7 +183,7 @@ Public Class OptionsAccessTests
         Assert.Contains(Contacts(_site.Store), Function(c) c.Key = "_ci-oof-users@defaultdomain.com" AndAlso
             c.Value.Contains("<Usr_id>carla@galnetix.test</Usr_id><Username>carla</Username><UserAlias>carla</UserAlias><Language>en</Language><ShowForwardPanel>False</ShowForwardPanel><ShowDateButton>False</ShowDateButton><bUserIsAdmin>True</bUserIsAdmin>"))
         Assert.True(IsAdmin("carla"))
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OofUsers2.aspx")
             s.Click("Grid", "Delete$" & RowOf(s, "carla@galnetix.test"))
             Assert.Equal(-1, RowOf(s, "carla@galnetix.test"))
@@ -204,7 +196,7 @@ Public Class OptionsAccessTests
     Public Sub GroupAddressListPickAndGridInsertGoIntoTheTable()
         Dim group As String = "Team " & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim typed As String = "x" & Guid.NewGuid().ToString("N").Substring(0, 8) & "@galnetix.test"
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OofUsers2.aspx")
             s.SetField("cbNewGroup", group)
             s.Click("bnAddGroup")

@@ -16,14 +16,6 @@ Public Class PortalTests
         _site = site
     End Sub
 
-    Private Function SignIn(login As String) As WebSession
-        Dim s As New WebSession(_site.BaseUrl)
-        s.Get("logon.aspx")
-        s.SetField("txtLogin", login)
-        s.Click("btnLogin")
-        Return s
-    End Function
-
     Private Shared Function Verified(s As WebSession) As Boolean
         Return Regex.IsMatch(s.Html, "id=""[^""]*_cbIsCIPVerified_input""[^>]*\schecked")
     End Function
@@ -58,7 +50,7 @@ Public Class PortalTests
 
     <Fact>
     Public Sub ConnectVerifiesOnlyTheRightWebCodeAndLocksTheFieldsChangeUnlocksThem()
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             s.Get("OofConfig.aspx")
             s.SetField("tbCustomerID", CustomerId)
             s.SetField("tbWebCode", "WRONG-CODE")
@@ -83,7 +75,7 @@ Public Class PortalTests
     <Fact>
     Public Sub OptionsAskForTheLicenceWithTheSavedWebCodeAndShowTheRefusal()
         Dim before As Byte() = ReadSettingsFile()
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             Try
                 ConnectAndSave(s, False)
                 s.Get("OofConfig.aspx")
@@ -101,10 +93,10 @@ Public Class PortalTests
     <Fact>
     Public Sub CloudModeWithOAuthOpensTheServiceMailboxWithThePortalToken()
         Dim before As Byte() = ReadSettingsFile()
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             Try
                 ConnectAndSave(s, True)
-                Using a As WebSession = SignIn("anna")
+                Using a As WebSession = _site.SignIn("anna")
                     Assert.EndsWith("/default.aspx", a.Url.AbsolutePath)
                     Assert.Contains("anna@galnetix.test", a.Html)
                     Assert.Contains("In Office", a.Html)
@@ -119,10 +111,10 @@ Public Class PortalTests
     <Fact>
     Public Sub SignInFallsBackToThePortalUserOnlyWhileVerified()
         Dim before As Byte() = ReadSettingsFile()
-        Using s As WebSession = SignIn("admin")
+        Using s As WebSession = _site.SignIn("admin")
             Try
                 ConnectAndSave(s, False)
-                Using c As WebSession = SignIn("clara.wolke@defaultdomain.com")
+                Using c As WebSession = _site.SignIn("clara.wolke@defaultdomain.com")
                     Assert.EndsWith("/default.aspx", c.Url.AbsolutePath)
                     Assert.Contains("clara.wolke@defaultdomain.com", c.Html)
                 End Using
@@ -130,7 +122,7 @@ Public Class PortalTests
                 Disconnect(s, before)
             End Try
         End Using
-        Using c As WebSession = SignIn("clara.wolke@defaultdomain.com")
+        Using c As WebSession = _site.SignIn("clara.wolke@defaultdomain.com")
             Assert.EndsWith("/logon.aspx", c.Url.AbsolutePath)
             Assert.Contains("User not found.", c.Html)
         End Using

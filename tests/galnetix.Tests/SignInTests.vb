@@ -30,6 +30,19 @@ Public Class SignInTests
     End Sub
 
     <Fact>
+    Public Sub ServiceTestPageOpensOnlyForASignedInUser()
+        Using s As New WebSession(_site.BaseUrl)
+            s.Get("OofService.aspx")
+            Assert.EndsWith("/logon.aspx", s.Url.AbsolutePath)
+            s.SetField("txtLogin", "ben")
+            s.Click("btnLogin")
+            Assert.Equal(HttpStatusCode.OK, s.Get("OofService.aspx"))
+            Assert.EndsWith("/OofService.aspx", s.Url.AbsolutePath)
+            Assert.Contains("Test processor", s.Html)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AccessDeniedLeadsToTheErrorPageWhichStoresTheNewPassword()
         Dim directoryFile As String = Path.Combine(_site.Store, "directory.xml")
         Dim settingsFile As String = Path.Combine(_site.Root, "src", "App_Data", "galveno-oof.xml")

@@ -62,21 +62,14 @@ Public Class SiteFixture
         End Try
     End Sub
 
-    ''' <summary>Puts the sample store back (for a test that needs the starting data).</summary>
-    Public Sub ResetStore()
-        Directory.Delete(Store, True)
-        CopyFolder(Path.Combine(Root, "stubs", "Independentsoft.Exchange", "SampleStore"), Store)
-    End Sub
-
-    Private Shared Sub CopyFolder(source As String, target As String)
-        Directory.CreateDirectory(target)
-        For Each f As String In Directory.GetFiles(source)
-            File.Copy(f, Path.Combine(target, Path.GetFileName(f)), True)
-        Next
-        For Each d As String In Directory.GetDirectories(source)
-            CopyFolder(d, Path.Combine(target, Path.GetFileName(d)))
-        Next
-    End Sub
+    ''' <summary>A new session signed in through logon.aspx with the given login.</summary>
+    Public Function SignIn(login As String) As WebSession
+        Dim s As New WebSession(BaseUrl)
+        s.Get("logon.aspx")
+        s.SetField("txtLogin", login)
+        s.Click("btnLogin")
+        Return s
+    End Function
 
     Private Shared Function FreePort() As Integer
         Dim l As New TcpListener(IPAddress.Loopback, 0)
