@@ -646,6 +646,7 @@ Public Class OofAction2Page
     Private Sub cbWLBActive_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cbWLBActive.Click
         If cbWLBActive.Checked Then
             modBase.gSettings.Item = CalculateWLB(modBase.gSettings.Item)
+            modBase.gSettings.Item.WLBActive = True
             ' The label shows the values CalculateWLB just stored on the item.
             lblWLBState.Text = "Start: " & modBase.gSettings.Item.WLBStart & " - Deliver: " & modBase.gSettings.Item.WLBDeliver
         Else

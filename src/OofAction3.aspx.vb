@@ -726,14 +726,14 @@ Public Class OofAction3Page
 
     ''' <summary>
     ''' Builds the mailbox auto-reply from the current item and the preview texts and writes it
-    ''' through _resource. The state stays Disabled when TFrom is empty and becomes Scheduled
+    ''' through _resource. The state is Enabled when TFrom is empty and becomes Scheduled
     ''' otherwise. TFrom and TTo must both be "hours:minutes" strings, or CInt or the array index
     ''' throws.
     ''' </summary>
     Public Sub SetStateToExchange()
         Dim _oof As New Independentsoft.Exchange.OutOfOffice
 
-        _oof.State = OutOfOfficeState.Disabled
+        _oof.State = OutOfOfficeState.Enabled
 
         If String.IsNullOrEmpty(ModBase.gSettings.Item.TFrom) = False Then
             _oof.State = OutOfOfficeState.Scheduled
@@ -746,15 +746,14 @@ Public Class OofAction3Page
             Dim tM As Integer = CInt(ts(1))
             ' Date drops any time of day already on From, so the hours that
             ' OnNewOrEditOofAppointment added earlier are not counted twice. For example, a From
-            ' of 08:30 with a TFrom of "08:30" still starts at 08:30. The value has an unspecified
-            ' kind, so ToUniversalTime treats it as the server's local time, not the zone stored
-            ' in Tzi.
-            _oof.Duration.StartTime = New DateTime(ModBase.gSettings.Item.From.Ticks).Date.AddHours(tH).AddMinutes(tM).ToUniversalTime
+            ' of 08:30 with a TFrom of "08:30" still starts at 08:30. The wall-clock time is taken in
+            ' the zone stored in Tzi and sent as UTC.
+            _oof.Duration.StartTime = TimeZoneInfo.ConvertTimeToUtc(New DateTime(ModBase.gSettings.Item.From.Ticks).Date.AddHours(tH).AddMinutes(tM), ModBase.gSettings.Tzi)
 
             ts = Split(ModBase.gSettings.Item.TTo, ":")
             tH = CInt(ts(0))
             tM = CInt(ts(1))
-            _oof.Duration.EndTime = New DateTime(ModBase.gSettings.Item.To.Ticks).Date.AddHours(tH).AddMinutes(tM).ToUniversalTime
+            _oof.Duration.EndTime = TimeZoneInfo.ConvertTimeToUtc(New DateTime(ModBase.gSettings.Item.To.Ticks).Date.AddHours(tH).AddMinutes(tM), ModBase.gSettings.Tzi)
 
 
         End If

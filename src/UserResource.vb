@@ -295,7 +295,7 @@ Public Class UserResource
 
   ''' <summary>
   ''' Writes only state, audience, duration and both replies, through a fresh OutOfOffice, so no
-  ''' other field of oofSettings reaches the server. The duration and reply texts of the passed
+  ''' other field of oofSettings reaches the server. The reply texts of the passed
   ''' object are changed in place. It returns silently when the session cannot be opened, and a
   ''' failing WebServiceSet is only logged.
   ''' </summary>
@@ -317,19 +317,7 @@ Public Class UserResource
       mySettings.ExternalAudience = oofSettings.ExternalAudience
 
       If oofSettings.Duration IsNot Nothing Then
-        If gSettings.Tzi IsNot Nothing Then
-          ' Times are read as wall clock in the configured zone and sent as UTC. With W. Europe
-          ' Standard Time in winter, 08:00 becomes 07:00. When that zone is the server's own,
-          ' times are passed on unconverted.
-          If gSettings.Tzi.Id <> TimeZoneInfo.Local.Id Then
-            ' The conversion throws if the Kind is Local or Utc and does not match the source
-            ' zone, so the Kind is cleared first.
-            oofSettings.Duration.StartTime = DateTime.SpecifyKind(oofSettings.Duration.StartTime, DateTimeKind.Unspecified)
-            oofSettings.Duration.StartTime = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(oofSettings.Duration.StartTime, gSettings.Tzi.Id, TimeZoneInfo.Utc.Id)
-            oofSettings.Duration.EndTime = DateTime.SpecifyKind(oofSettings.Duration.EndTime, DateTimeKind.Unspecified)
-            oofSettings.Duration.EndTime = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(oofSettings.Duration.EndTime, gSettings.Tzi.Id, TimeZoneInfo.Utc.Id)
-          End If
-        End If
+        ' Duration times come in as UTC (from Exchange or converted by the caller).
         mySettings.Duration = New TimeDuration(oofSettings.Duration.StartTime, oofSettings.Duration.EndTime)
       End If
 

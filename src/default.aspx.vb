@@ -618,14 +618,12 @@ Public Class DefaultPage
                     Dim sDateTo As DateTime = gSettings.mySelected_user.OofSettings.Duration.EndTime
 
                     If Not gSettings.Tzi Is Nothing Then
-                        If (gSettings.Tzi.Id <> TimeZoneInfo.Local.Id) Then
                             'convert sDateFrom to current timeZone from UTC
                             sDateFrom = System.DateTime.SpecifyKind(sDateFrom, DateTimeKind.Unspecified)
                             sDateFrom = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(sDateFrom, TimeZoneInfo.Utc.Id, gSettings.Tzi.Id)
                             'convert sDateTo to current timeZone from UTC
                             sDateTo = DateTime.SpecifyKind(sDateTo, DateTimeKind.Unspecified)
                             sDateTo = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(sDateTo, TimeZoneInfo.Utc.Id, gSettings.Tzi.Id)
-                        End If
                     End If
 
                     tbStartDate.Text = sDateFrom
