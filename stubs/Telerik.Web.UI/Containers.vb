@@ -42,72 +42,58 @@ Namespace Telerik.Web.UI
         Inherits RadContainer
     End Class
 
+    ''' <summary>Items given in markup become child controls of the owner.</summary>
+    Public Class ChildControlCollection(Of T As Control)
+        Inherits Collection(Of T)
+
+        Private ReadOnly _owner As Control
+
+        Friend Sub New(owner As Control)
+            _owner = owner
+        End Sub
+
+        Protected Overrides Sub InsertItem(index As Integer, item As T)
+            MyBase.InsertItem(index, item)
+            _owner.Controls.Add(item)
+        End Sub
+    End Class
+
     Public Class LayoutColumn
         Inherits RadContainer
 
         Public Property Span As Integer
     End Class
 
-    Public Class LayoutColumnCollection
-        Inherits Collection(Of LayoutColumn)
-
-        Private ReadOnly _owner As Control
-
-        Friend Sub New(owner As Control)
-            _owner = owner
-        End Sub
-
-        Protected Overrides Sub InsertItem(index As Integer, item As LayoutColumn)
-            MyBase.InsertItem(index, item)
-            _owner.Controls.Add(item)
-        End Sub
-    End Class
-
     <ParseChildren(True), PersistChildren(False)>
     Public Class LayoutRow
         Inherits RadContainer
 
-        Private ReadOnly _columns As LayoutColumnCollection
+        Private ReadOnly _columns As ChildControlCollection(Of LayoutColumn)
 
         Public Sub New()
-            _columns = New LayoutColumnCollection(Me)
+            _columns = New ChildControlCollection(Of LayoutColumn)(Me)
         End Sub
 
         <PersistenceMode(PersistenceMode.InnerProperty)>
-        Public ReadOnly Property Columns As LayoutColumnCollection
+        Public ReadOnly Property Columns As ChildControlCollection(Of LayoutColumn)
             Get
                 Return _columns
             End Get
         End Property
     End Class
 
-    Public Class LayoutRowCollection
-        Inherits Collection(Of LayoutRow)
-
-        Private ReadOnly _owner As Control
-
-        Friend Sub New(owner As Control)
-            _owner = owner
-        End Sub
-
-        Protected Overrides Sub InsertItem(index As Integer, item As LayoutRow)
-            MyBase.InsertItem(index, item)
-            _owner.Controls.Add(item)
-        End Sub
-    End Class
-
     <ParseChildren(True), PersistChildren(False)>
     Public Class RadPageLayout
         Inherits RadContainer
 
-        Private ReadOnly _rows As LayoutRowCollection
+        Private ReadOnly _rows As ChildControlCollection(Of LayoutRow)
 
         Public Sub New()
-            _rows = New LayoutRowCollection(Me)
+            _rows = New ChildControlCollection(Of LayoutRow)(Me)
         End Sub
 
         <PersistenceMode(PersistenceMode.InnerProperty)>
-        Public ReadOnly Property Rows As LayoutRowCollection
+        Public ReadOnly Property Rows As ChildControlCollection(Of LayoutRow)
             Get
                 Return _rows
             End Get
@@ -220,36 +206,21 @@ Namespace Telerik.Web.UI
         End Sub
     End Class
 
-    Public Class RadWindowCollection
-        Inherits Collection(Of RadWindow)
-
-        Private ReadOnly _owner As Control
-
-        Friend Sub New(owner As Control)
-            _owner = owner
-        End Sub
-
-        Protected Overrides Sub InsertItem(index As Integer, item As RadWindow)
-            MyBase.InsertItem(index, item)
-            _owner.Controls.Add(item)
-        End Sub
-    End Class
-
     ''' <summary>Holds windows; RadAlert messages are rendered where the manager stands.</summary>
     <ParseChildren(True), PersistChildren(False)>
     Public Class RadWindowManager
         Inherits WebControl
 
-        Private ReadOnly _windows As RadWindowCollection
+        Private ReadOnly _windows As ChildControlCollection(Of RadWindow)
         Private ReadOnly _alerts As New List(Of String())
 
         Public Sub New()
             MyBase.New(HtmlTextWriterTag.Div)
-            _windows = New RadWindowCollection(Me)
+            _windows = New ChildControlCollection(Of RadWindow)(Me)
         End Sub
 
         <PersistenceMode(PersistenceMode.InnerProperty)>
-        Public ReadOnly Property Windows As RadWindowCollection
+        Public ReadOnly Property Windows As ChildControlCollection(Of RadWindow)
             Get
                 Return _windows
             End Get

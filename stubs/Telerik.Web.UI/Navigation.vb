@@ -323,35 +323,20 @@ Namespace Telerik.Web.UI
         End Property
     End Class
 
-    Public Class RadWizardStepCollection
-        Inherits Collection(Of RadWizardStep)
-
-        Private ReadOnly _owner As RadWizard
-
-        Friend Sub New(owner As RadWizard)
-            _owner = owner
-        End Sub
-
-        Protected Overrides Sub InsertItem(index As Integer, item As RadWizardStep)
-            MyBase.InsertItem(index, item)
-            _owner.Controls.Add(item)
-        End Sub
-    End Class
-
     ''' <summary>Shows the step titles (the active one marked) and the active step's content.</summary>
     <ParseChildren(True), PersistChildren(False)>
     Public Class RadWizard
         Inherits WebControl
 
-        Private ReadOnly _steps As RadWizardStepCollection
+        Private ReadOnly _steps As ChildControlCollection(Of RadWizardStep)
 
         Public Sub New()
             MyBase.New(HtmlTextWriterTag.Div)
-            _steps = New RadWizardStepCollection(Me)
+            _steps = New ChildControlCollection(Of RadWizardStep)(Me)
         End Sub
 
         <PersistenceMode(PersistenceMode.InnerProperty)>
-        Public ReadOnly Property WizardSteps As RadWizardStepCollection
+        Public ReadOnly Property WizardSteps As ChildControlCollection(Of RadWizardStep)
             Get
                 Return _steps
             End Get
