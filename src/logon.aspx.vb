@@ -6,10 +6,12 @@
 Public Class LogonPage
     Inherits BasePage
 
-    Protected WithEvents txtLogin As TextBox
-    Protected WithEvents btnLogin As Button
-    Protected lblLogin As Label
-    Protected lblMessage As Label
+    Protected Overrides Sub OnInit(e As EventArgs)
+        ' Opening this page (not its own post-back) ends the signed-in session: Sign out. The
+        ' query string (?om=, ?aL=) stays with the page.
+        If Not IsPostBack Then Session.Clear()
+        MyBase.OnInit(e)
+    End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         lblLogin.Text = clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sEmailOrUserName)

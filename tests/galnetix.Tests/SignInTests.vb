@@ -30,6 +30,18 @@ Public Class SignInTests
     End Sub
 
     <Fact>
+    Public Sub SignOutEndsTheSessionSoTheOverviewSendsToLogon()
+        Using s As WebSession = _site.SignIn("anna")
+            Assert.EndsWith("/default.aspx", s.Url.AbsolutePath)
+            Dim signOut As String = Text.RegularExpressions.Regex.Match(s.Html, "href=""([^""]*)""[^>]*>Sign out<").Groups(1).Value
+            s.Get(Net.WebUtility.HtmlDecode(signOut))
+            Assert.EndsWith("/logon.aspx", s.Url.AbsolutePath)
+            s.Get("default.aspx")
+            Assert.EndsWith("/logon.aspx", s.Url.AbsolutePath)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ServiceTestPageOpensOnlyForASignedInUser()
         Using s As New WebSession(_site.BaseUrl)
             s.Get("OofService.aspx")
