@@ -78,7 +78,7 @@ Public Class DashboardPage
         End If
 
         ' Fill Dashboard with Appointments for EXT_Today
-        FillOofGrid(CType(Session("AzureUserTimeone"), String))
+        FillOofGrid(CType(Session("AzureUserTimeone"), String), Not IsPostBack)
 
         ' An existing isMaster value is kept, and only a missing one is set to False.
         If Not Me.Session("isMaster") Is Nothing Then
@@ -96,8 +96,8 @@ Public Class DashboardPage
         Dim Dashboard_Appointments As List(Of UserPropertiesInfo)
         Dim dNow As DateTime = Now
 
-        ' The list is cached per session and fetched again only when missing or when forceReload
-        ' is passed. A change of date does not refresh it.
+        ' The list is cached per session for post-backs and fetched again when missing or when
+        ' forceReload is passed (on opening the page).
         If Session("Dashboard_Appointments") Is Nothing OrElse forceReload Then
             Session("Dashboard_Appointments") = gSettings.cWS.Service_Appointments_Get_DayView(Today, Today)
         End If
@@ -250,12 +250,12 @@ Public Class DashboardPage
             ' Empty grid cells render as "&nbsp;", so it is stripped before the empty test.
             sTime = sTime.Replace("&nbsp;", "")
             If Not String.IsNullOrEmpty(sTime) Then
-                ' "9:30" adds 9 hours and 30 minutes to the date. Text without a colon, or with
+                ' "9:30" sets 9 hours and 30 minutes on the date. Text without a colon, or with
                 ' non-numeric parts, throws and is logged, and the date comes back unchanged.
                 Dim timeParts() As String = Split(sTime, ":")
                 Dim hours As Integer = CInt(timeParts(0))
                 Dim minutes As Integer = CInt(timeParts(1))
-                changedDtm = sDate.AddHours(hours).AddMinutes(minutes)
+                changedDtm = changedDtm.Date.AddHours(hours).AddMinutes(minutes)
             End If
         Catch ex As Exception
             Log.Error("HandleDateAndTimeString: " & ex.ToString)
@@ -297,6 +297,8 @@ Public Class DashboardPage
 
     Private Sub CTZComboBox_SelectedIndexChanged(sender As Object, e As Telerik.Web.UI.RadComboBoxSelectedIndexChangedEventArgs) Handles CTZComboBox.SelectedIndexChanged
         Dim selectedTimezoneId As String = CTZComboBox.SelectedItem.Value
+        Session("AzureUserTimeone") = selectedTimezoneId
+        FillOofGrid(selectedTimezoneId)
     End Sub
 
     Private Sub gvAppointments_ItemDataBound(sender As Object, e As Telerik.Web.UI.GridItemEventArgs) Handles gvAppointments.ItemDataBound

@@ -168,9 +168,10 @@ Public Class DisclaimerEditor
     End Sub
 
     Private Sub SaveButton_Click(sender As Object, e As EventArgs) Handles SaveButton.Click
-        ' The cleaned name is written back so the save, the session value and the redirect all use
-        ' the same string.
+        ' The cleaned name, with the ".htm" that SaveTemplate adds, is written back so the save,
+        ' the session value and the redirect all use the same string.
         NameTextBox.Text = OoFTemplateService.CleanFilename(NameTextBox.Text)
+        If Not NameTextBox.Text.ToLower().EndsWith(".htm") Then NameTextBox.Text &= ".htm"
 
         If OoFTemplateService.SaveTemplate(NameTextBox.Text, BodyTextBox.Text, tbText.Text) Then
             FlashSuccess("Template successfully saved")

@@ -68,7 +68,7 @@ Public Class OofUsers2Page
                 oUser = UserFromAnyWhere.Instance().GetUserBysAmAccountName(jaUserTableReader.Username)
             Catch ex As Exception
                 FlashDanger(ex.Message)
-                Response.Redirect("~/OofUsers.aspx", True)
+                Response.Redirect("~/OofUsers2.aspx", True)
                 Return
             End Try
 

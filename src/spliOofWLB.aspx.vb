@@ -224,7 +224,7 @@ Public Class OofWLBPage
     Private Sub bnWLBGetRule_Click(sender As Object, e As EventArgs) Handles bnWLBGetRule.Click
 
         Try
-            gSettings.cWS.GetWLBRule(gSettings.mySelected_user.Mail)
+            lblWLBInfo.Text = gSettings.cWS.GetWLBRule(gSettings.mySelected_user.Mail).ResponceValue
         Catch ex As Exception
         End Try
 

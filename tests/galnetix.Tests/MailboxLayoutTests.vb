@@ -1,7 +1,5 @@
 Imports System.Net
 Imports System.Text.RegularExpressions
-Imports System.Web
-Imports System.Web.SessionState
 
 ''' <summary>
 ''' Issue 8 jobs 4–8 through the site (dashboard, address list, other mailbox, work-life balance,
@@ -39,29 +37,53 @@ Public Class MailboxLayoutTests
         Return mb.Root.Element("folders").Elements("folder").FirstOrDefault(Function(f) f.Value = "CI-Work-Life-Balance")
     End Function
 
-    ' An absence of today for the user, through the wizard; refused only when one overlaps already.
-    Private Sub AbsenceToday(login As String)
+    ' An absence of today for the user through the wizard, all day or from/to the given times;
+    ' refused only when one overlaps already.
+    Private Sub AbsenceToday(login As String, Optional fromTime As String = Nothing, Optional toTime As String = Nothing)
         Using s As WebSession = _site.SignIn(login)
             s.Click("btnNew")
+            If fromTime IsNot Nothing Then
+                s.Check("jcbOOF", False)
+                s.PostBack("jcbOOF")
+                s.SetField("jsccStartTime", fromTime)
+                s.SetField("jsccEndTime", toTime)
+            End If
             s.SetField("cboSubject", "Vacation")
             s.Click("btnSave")
             If s.Url.AbsolutePath.EndsWith("/OofAction2.aspx") Then
                 s.Click("btnSave")
                 s.Click("btnSave")
-                s.Click("btnNo")
+                ' Running now: the page asks whether to switch OOF on.
+                If s.Url.AbsolutePath.EndsWith("/OofAction3.aspx") Then s.Click("btnNo")
                 Assert.EndsWith("/Default.aspx", s.Url.AbsolutePath)
+            Else
+                Assert.Contains("Schedule item conficts with a exist item!", s.Html)
             End If
         End Using
     End Sub
 
+    ' Start date, start time, end date, end time of the user's row on the dashboard.
+    Private Shared Function DashboardRow(s As WebSession, mail As String) As String()
+        Dim row As Match = Regex.Match(s.Html, "<tr id=""[^""]*gvAppointments_r\d+""[^>]*>(?:(?!</tr>).)*" & Regex.Escape(mail) & "(?:(?!</tr>).)*</tr>", RegexOptions.Singleline)
+        Assert.True(row.Success, "no row of " & mail & " on the dashboard")
+        Return Regex.Matches(row.Value, "<td>([^<]*)</td>").Cast(Of Match).Skip(2).Take(4).Select(Function(c) c.Groups(1).Value).ToArray()
+    End Function
+
+    ' ben's absence of today 08:00–17:00 (W. Europe), saved after the admin's first visit of the
+    ' dashboard in this session: shown with its times, then in a second zone chosen on the page.
     <Fact>
-    Public Sub DashboardListsTodaysAbsenceOfAUser()
-        AbsenceToday("carla")
+    Public Sub DashboardListsTodaysAbsenceOfAUserWithItsTimesInTheChosenZone()
+        Dim shown = Function(d As DateTime) {d.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture), d.ToString("HH:mm")}
         Using s As WebSession = _site.SignIn("admin")
             s.Get("Dashboard.aspx")
-            Dim row As Match = Regex.Match(s.Html, "<tr id=""[^""]*gvAppointments_r\d+""[^>]*>(?:(?!</tr>).)*carla@galnetix\.test(?:(?!</tr>).)*</tr>", RegexOptions.Singleline)
-            Assert.True(row.Success, "no row of carla on the dashboard")
-            Assert.Contains(Today.ToShortDateString(), row.Value)
+            AbsenceToday("ben", "08:00", "17:00")
+            s.Get("Dashboard.aspx")
+            Assert.Equal(shown(Today.AddHours(8)).Concat(shown(Today.AddHours(17))), DashboardRow(s, "ben@galnetix.test"))
+
+            s.SetField("CTZComboBox", "Tokyo Standard Time")
+            s.PostBack("CTZComboBox")
+            Dim toTokyo = Function(d As DateTime) TimeZoneInfo.ConvertTime(DateTime.SpecifyKind(d, DateTimeKind.Unspecified), TimeZoneInfo.FindSystemTimeZoneById("W. Europe Standard Time"), TimeZoneInfo.FindSystemTimeZoneById("Tokyo Standard Time"))
+            Assert.Equal(shown(toTokyo(Today.AddHours(8))).Concat(shown(toTokyo(Today.AddHours(17)))), DashboardRow(s, "ben@galnetix.test"))
         End Using
     End Sub
 
@@ -181,6 +203,8 @@ Public Class MailboxLayoutTests
             Assert.Equal("True", Text(s, "lblWLBInfo"))
             Dim rule As XElement = Mailbox("ben@galnetix.test").Root.Element("rules").Elements("rule").Single()
             Assert.Equal({"CI-Work-Life-Balance - ben@galnetix.test", folderId}, {rule.Attribute("name").Value, rule.Element("actions").Element("moveToFolder").Value})
+            s.Click("bnWLBGetRule")
+            Assert.Equal("CI-Work-Life-Balance - ben@galnetix.test", Text(s, "lblWLBInfo"))
             s.Click("bnWLBGetState")
             Assert.Equal({"CI-Work-Life-Balance - ben@galnetix.test", "Priority: 1"}, {Text(s, "lblWLBInfo"), Text(s, "lblPriority")})
             s.Click("bnWLBDeleteRule")
@@ -247,24 +271,6 @@ Public Class MailboxLayoutTests
 
 #Region "Rules"
 
-    Private Shared ReadOnly StoreSetting As String = Environment.GetEnvironmentVariable("GALNETIX_EXCHANGE_STORE")
-
-    ' A request context with its own session and settings; cWS reaches the site's store.
-    Private Function UseSession() As CloudSettings
-        Dim ctx As New HttpContext(New HttpRequest("", "http://localhost/", ""), New HttpResponse(New StringWriter()))
-        SessionStateUtility.AddHttpSessionStateToContext(ctx, New HttpSessionStateContainer(Guid.NewGuid().ToString("N"), New SessionStateItemCollection(),
-            New HttpStaticObjectsCollection(), 20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
-        HttpContext.Current = ctx
-        Dim cs As New CloudSettings
-        ctx.Session("CloudSettings") = cs
-        Environment.SetEnvironmentVariable("GALNETIX_EXCHANGE_STORE", _site.Store)
-        cs.mySettingsOof = clsOoFXML.XMLReaderOof(Path.Combine(_site.Root, "src", "App_Data", "galveno-oof.xml"))
-        cs.cWS = New clsWebService(cs.GlobalSettings, False)
-        ' As on the site, the service mailbox's start fetches the server's time zones.
-        cs.cWS.InitServiceMailbox()
-        Return cs
-    End Function
-
     ' Period in W. Europe time (the fallback of an empty zone) from/to the given offsets of now.
     Private Shared Function Period(fromHours As Double, toHours As Double, Optional switchHours As Double = -48) As UserPropertiesInfo
         Dim nowWE As DateTime = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(DateTime.UtcNow, "W. Europe Standard Time")
@@ -275,7 +281,8 @@ Public Class MailboxLayoutTests
 
     <Fact>
     Public Sub InTimeChecksTakeTimesSwitchTimeAndWholeLastDay()
-        UseSession()
+        ' As on the site, the service mailbox's start fetches the server's time zones.
+        _site.UseSession(_site.Store).cWS.InitServiceMailbox()
         Try
             Assert.True(clsCheckAppointment.CheckIf_Appointment_IsInTime_WithDateTime(Period(-1, 1), Now, False))
             Assert.False(clsCheckAppointment.CheckIf_Appointment_IsInTime_WithDateTime(Period(1, 2), Now, False))
@@ -288,8 +295,7 @@ Public Class MailboxLayoutTests
             allDay.To = allDay.From : allDay.TFrom = "" : allDay.TTo = "" : allDay.OutOfOffice = True
             Assert.True(clsCheckAppointment.CheckIf_Appointment_IsInTime_WithDateTime(allDay, Now, False))
         Finally
-            Environment.SetEnvironmentVariable("GALNETIX_EXCHANGE_STORE", StoreSetting)
-            HttpContext.Current = Nothing
+            SiteFixture.EndSession()
         End Try
     End Sub
 

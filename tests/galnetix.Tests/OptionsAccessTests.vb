@@ -1,7 +1,5 @@
 Imports System.Net
 Imports System.Text.RegularExpressions
-Imports System.Web
-Imports System.Web.SessionState
 
 ''' <summary>
 ''' Admin jobs of issue 9: the options (OofConfig.aspx) and the access table (OofUsers2.aspx),
@@ -132,10 +130,10 @@ Public Class OptionsAccessTests
             New XAttribute("created", "2026-01-01T00:00:00.0000000Z"), New XAttribute("parent", rootId), folder))
         pub.Save(publicFile)
         Try
-            UseSession(_site.Store).cWS.Service_Appointment_Create(New UserPropertiesInfo With {.eMail = "oofservice@galnetix.test", .SAMAccountName = "oofservice",
+            _site.UseSession(_site.Store).cWS.Service_Appointment_Create(New UserPropertiesInfo With {.eMail = "oofservice@galnetix.test", .SAMAccountName = "oofservice",
                 .From = Today.AddDays(2), .[To] = Today.AddDays(3), .TFrom = "00:00", .TTo = "00:00", .Notes = notes, .OutOfOffice = True})
         Finally
-            EndSession()
+            SiteFixture.EndSession()
         End Try
 
         Try
@@ -223,32 +221,6 @@ Public Class OptionsAccessTests
 
 #Region "Rules"
 
-    ''' <summary>
-    ''' A request context with its own session, as the site gives each visitor, holding fresh
-    ''' CloudSettings read from the settings file; with a store, cWS is connected to that store.
-    ''' </summary>
-    Private Function UseSession(Optional store As String = Nothing) As CloudSettings
-        Dim ctx As New HttpContext(New HttpRequest("", "http://localhost/", ""), New HttpResponse(New StringWriter()))
-        SessionStateUtility.AddHttpSessionStateToContext(ctx, New HttpSessionStateContainer(Guid.NewGuid().ToString("N"), New SessionStateItemCollection(),
-            New HttpStaticObjectsCollection(), 20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
-        HttpContext.Current = ctx
-        Dim cs As New CloudSettings
-        ctx.Session("CloudSettings") = cs
-        If store IsNot Nothing Then
-            Environment.SetEnvironmentVariable("GALNETIX_EXCHANGE_STORE", store)
-            cs.mySettingsOof = clsOoFXML.XMLReaderOof(SettingsFile())
-            cs.cWS = New clsWebService(cs.GlobalSettings, False)
-        End If
-        Return cs
-    End Function
-
-    Private Shared ReadOnly StoreSetting As String = Environment.GetEnvironmentVariable("GALNETIX_EXCHANGE_STORE")
-
-    Private Shared Sub EndSession()
-        Environment.SetEnvironmentVariable("GALNETIX_EXCHANGE_STORE", StoreSetting)
-        HttpContext.Current = Nothing
-    End Sub
-
     ' The values Save writes (Fill: cloud password and customer ID already encrypted; the Exchange
     ' account from the global settings, encrypted by the writer) come back the same in a new session.
     <Fact>
@@ -256,7 +228,7 @@ Public Class OptionsAccessTests
         Dim file As String = Path.GetTempFileName()
         Try
             Dim crypt As New CryptEncrypt
-            Dim cs As CloudSettings = UseSession()
+            Dim cs As CloudSettings = _site.UseSession()
             Dim s As New clsTorriLorSettings With {.INI_AllUsersGroup = "Everyone", .INI_StartUpLanguage = "en", .INI_NoActiveDirectory = True,
                 .INI_Loglevel = 3, .INI_CloudMode = True, .INI_CloudServerDomain = "galnetix.test",
                 .INI_CloudServerPass = crypt.PassWord_Crypt("p&ss ""<wörd>"""), .INI_CloudWCI = crypt.PassWord_Crypt("C0100042")}
@@ -273,7 +245,7 @@ Public Class OptionsAccessTests
             End With
             clsOoFXML.XMLWriterOof(file, s)
 
-            Dim back As CloudSettings = UseSession()
+            Dim back As CloudSettings = _site.UseSession()
             Dim r As clsTorriLorSettings = clsOoFXML.XMLReaderOof(file)
             Assert.Equal({"Everyone", "en", "galnetix.test"}, {r.INI_AllUsersGroup, r.INI_StartUpLanguage, r.INI_CloudServerDomain})
             Assert.Equal({True, True}, {r.INI_NoActiveDirectory, r.INI_CloudMode})
@@ -286,7 +258,7 @@ Public Class OptionsAccessTests
                              {.ExchangeServer, .User, .Password, .Domain, .EWSMail, .EWSServerUrl, .EWSSettingsUrl})
             End With
         Finally
-            EndSession()
+            SiteFixture.EndSession()
             IO.File.Delete(file)
         End Try
     End Sub
@@ -299,7 +271,7 @@ Public Class OptionsAccessTests
         Directory.CreateDirectory(store)
         File.Copy(Path.Combine(_site.Root, "stubs", "Independentsoft.Exchange", "SampleStore", "directory.xml"), Path.Combine(store, "directory.xml"))
         Try
-            Dim cs As CloudSettings = UseSession(store)
+            Dim cs As CloudSettings = _site.UseSession(store)
             cs.cWS.Service_UsersTable_Create(New List(Of UsersTableReader) From {
                 New UsersTableReader With {.Usr_id = "old@galnetix.test", .Username = "old", .UserAlias = "old", .Language = "de", .ShowOnlyThisGrp = ""}})
             Dim table As New List(Of UsersTableReader) From {
@@ -309,13 +281,13 @@ Public Class OptionsAccessTests
                     .ShowForwardPanel = False, .ShowDateButton = True, .bUserIsAdmin = False, .ShowOnlyThisGrp = ""}}
             cs.cWS.Service_UsersTable_Create(table)
 
-            Dim back As List(Of UsersTableReader) = UseSession(store).cWS.Service_UsersTable_Read_All()
+            Dim back As List(Of UsersTableReader) = _site.UseSession(store).cWS.Service_UsersTable_Read_All()
             Assert.Equal(
                 table.Select(Function(u) String.Join("|", u.Usr_id, u.Username, u.UserAlias, u.Language, u.ShowForwardPanel, u.ShowDateButton, u.bUserIsAdmin, u.ShowOnlyThisGrp)),
                 back.Select(Function(u) String.Join("|", u.Usr_id, u.Username, u.UserAlias, u.Language, u.ShowForwardPanel, u.ShowDateButton, u.bUserIsAdmin, u.ShowOnlyThisGrp)))
             Assert.Single(Contacts(store), Function(c) c.Key = "_ci-oof-users@defaultdomain.com")
         Finally
-            EndSession()
+            SiteFixture.EndSession()
             Directory.Delete(store, True)
         End Try
     End Sub

@@ -71,17 +71,43 @@ Public Class PortalTests
         End Using
     End Sub
 
-    ' The stand-in never licenses: the page keeps the registration panel editable and its own name.
+    ' The site's log lines of this visitor's session (the log tags each line with the session id).
+    Private Function SessionLog(s As WebSession) As String
+        Dim id As String = s.Cookies.GetCookies(_site.BaseUrl)("ASP.NET_SessionId").Value
+        Dim file As String = Directory.GetFiles(Path.Combine(_site.Root, "src", "logs"), "*_ci-oof-web.log").OrderBy(Function(f) IO.File.GetLastWriteTimeUtc(f)).Last()
+        Using r As New StreamReader(New FileStream(file, FileMode.Open, FileAccess.Read, FileShare.ReadWrite Or FileShare.Delete))
+            Return String.Join(vbLf, r.ReadToEnd().Split(ChrW(10)).Where(Function(l) l.Contains(id)))
+        End Using
+    End Function
+
+    ' Options load asks for the licence with the saved web code: a wrong code is refused (logged,
+    ' as the page shows nothing of it); the stand-in never licenses the right one, so the page keeps
+    ' the registration panel editable and its own name.
     <Fact>
     Public Sub OptionsAskForTheLicenceWithTheSavedWebCodeAndShowTheRefusal()
+        Const refused As String = "CheckSerial ERROR in Responce: Wrong web code, customer or password."
         Dim before As Byte() = ReadSettingsFile()
         Using s As WebSession = _site.SignIn("admin")
             Try
+                s.Get("OofConfig.aspx")
+                s.SetField("tbCustomerID", CustomerId)
+                s.SetField("tbWebCode", "WRONG-CODE")
+                s.Click("bnSave")
+                s.Get("OofConfig.aspx")
+                Dim deadline As DateTime = DateTime.UtcNow.AddSeconds(10)
+                Do Until SessionLog(s).Contains(refused) OrElse DateTime.UtcNow > deadline
+                    Threading.Thread.Sleep(200)
+                Loop
+                Assert.Contains(refused, SessionLog(s))
+
                 ConnectAndSave(s, False)
+                Dim refusals As Integer = Regex.Matches(SessionLog(s), Regex.Escape(refused)).Count
                 s.Get("OofConfig.aspx")
                 Assert.Equal(WebCode, Field(s, "tbWebCode"))
                 Assert.NotNull(Field(s, "TextBoxName"))
                 Assert.NotEqual("CI-Cloud-Portal Abonnement", Field(s, "TextBoxName"))
+                Threading.Thread.Sleep(1000)
+                Assert.Equal(refusals, Regex.Matches(SessionLog(s), Regex.Escape(refused)).Count)
             Finally
                 Disconnect(s, before)
             End Try

@@ -3,6 +3,8 @@ Imports System.Net
 Imports System.Net.Http
 Imports System.Net.Sockets
 Imports System.Threading
+Imports System.Web
+Imports System.Web.SessionState
 
 ''' <summary>Tests in this collection share one running site.</summary>
 <CollectionDefinition("site")>
@@ -70,6 +72,33 @@ Public Class SiteFixture
         s.Click("btnLogin")
         Return s
     End Function
+
+    ''' <summary>
+    ''' A request context with its own session, as the site gives each visitor, holding fresh
+    ''' CloudSettings; with a store, read from the settings file, and cWS is connected to that store.
+    ''' EndSession ends it.
+    ''' </summary>
+    Public Function UseSession(Optional store As String = Nothing) As CloudSettings
+        Dim ctx As New HttpContext(New HttpRequest("", "http://localhost/", ""), New HttpResponse(New StringWriter()))
+        SessionStateUtility.AddHttpSessionStateToContext(ctx, New HttpSessionStateContainer(Guid.NewGuid().ToString("N"), New SessionStateItemCollection(),
+            New HttpStaticObjectsCollection(), 20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
+        HttpContext.Current = ctx
+        Dim cs As New CloudSettings
+        ctx.Session("CloudSettings") = cs
+        If store IsNot Nothing Then
+            Environment.SetEnvironmentVariable("GALNETIX_EXCHANGE_STORE", store)
+            cs.mySettingsOof = clsOoFXML.XMLReaderOof(_settingsFile)
+            cs.cWS = New clsWebService(cs.GlobalSettings, False)
+        End If
+        Return cs
+    End Function
+
+    Private Shared ReadOnly StoreSetting As String = Environment.GetEnvironmentVariable("GALNETIX_EXCHANGE_STORE")
+
+    Public Shared Sub EndSession()
+        Environment.SetEnvironmentVariable("GALNETIX_EXCHANGE_STORE", StoreSetting)
+        HttpContext.Current = Nothing
+    End Sub
 
     Private Shared Function FreePort() As Integer
         Dim l As New TcpListener(IPAddress.Loopback, 0)
