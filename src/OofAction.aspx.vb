@@ -112,7 +112,7 @@ Public Class OofActionPage
 
                     InitForm(False)
                     ltActionHeader.Text = clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.lblMsgEditAppointment)
-                Case CloudSettings.myMode.NewData
+                Case CloudSettings.myMode.NewData, CloudSettings.myMode.NewSerieData
                     ' New-entry defaults are only applied while Action1Done is false. Otherwise
                     ' the values already held in gSettings.Item are kept and shown again.
                     If Not gSettings.Action1Done Then
@@ -313,7 +313,7 @@ Public Class OofActionPage
                             Response.Redirect("OofAction2.aspx", True)
                         End If
                     End If
-                Case CloudSettings.myMode.NewData
+                Case CloudSettings.myMode.NewData, CloudSettings.myMode.NewSerieData
                     FillItem(gSettings.mySelected_user.Mail)
 
                     If CheckDataForSave() Then
@@ -562,7 +562,7 @@ Public Class OofActionPage
     ''' This copies the form into gSettings.Item for the given mailbox. The checks and the next step
     ''' read only the item, never the controls.
     ''' </summary>
-    Public Sub FillItem(sMailBox As String)
+    Public Overridable Sub FillItem(sMailBox As String)
         With gSettings.Item
             .SAMAccountName = sMailBox
             .Category = "Abwesend/Out-Of-Office"

@@ -302,6 +302,12 @@ Partial Public Class clsWebService
                         Exit For
                     End Try
                 Next
+                ' The stored data are the series' (its first occurrence): an occurrence's dates and
+                ' switch time are moved by its distance from the series start.
+                Dim shift As TimeSpan = myServiceAppointment.StartTime - Service_Get_Item_Appointment(New RecurringMasterItemId(myServiceAppointment.ItemId.Id, myServiceAppointment.ItemId.ChangeKey)).StartTime
+                Userpropertiesinfo.From = Userpropertiesinfo.From.Add(shift)
+                Userpropertiesinfo.To = Userpropertiesinfo.To.Add(shift)
+                Userpropertiesinfo.Switchfrom = Userpropertiesinfo.Switchfrom.Add(shift)
             ElseIf myServiceAppointment.InstanceType = InstanceType.Master Then
 
                 ' Keeps the switch time at the same distance from the start as in the stored data.

@@ -201,7 +201,7 @@ Namespace Independentsoft.Exchange
             rec.SetProp("IsPrivate", BoolText(IsPrivate))
             rec.SetProp("Location", Location)
             rec.SetProp("MeetingStatus", MeetingStatus.ToString())
-            If Recurrence IsNot Nothing Then rec.SetProp("Recurrence", "true")
+            If Recurrence IsNot Nothing Then Recurrence.WriteTo(rec)
             rec.SetProp("ReminderIsSet", BoolText(ReminderIsSet))
             rec.SetProp("ResponseStatus", ResponseStatus.ToString())
             rec.SetProp("BusyStatus", BusyStatus.ToString())
@@ -219,7 +219,7 @@ Namespace Independentsoft.Exchange
             Location = rec.GetProp("Location")
             MeetingStatus = ParseEnum(Of MeetingStatus)(rec.GetProp("MeetingStatus"))
             If rec.HasRecurrence Then
-                Recurrence = New Recurrence
+                Recurrence = Global.Independentsoft.Exchange.Recurrence.FromRecord(rec)
                 _instanceType = InstanceType.Master
             End If
             ReminderIsSet = rec.GetProp("ReminderIsSet") <> "false"
@@ -233,19 +233,29 @@ Namespace Independentsoft.Exchange
             Return Nothing
         End Function
 
-        ''' <summary>Occurrence number index (from 1) of a recurring master record.</summary>
+        ''' <summary>
+        ''' Occurrence number index (from 1) of a recurring master record: the master's fields with
+        ''' the occurrence's start and the master's duration.
+        ''' </summary>
         Friend Shared Function Occurrence(master As ItemRecord, index As Integer) As Appointment
-            ' The callers never give the recurrence a pattern, so the series holds one occurrence:
-            ' the master's own dates.
-            If Not master.HasRecurrence OrElse index <> 1 Then
-                Throw New ServiceRequestException("Occurrence index is out of recurrence range.")
-            End If
             Dim app As New Appointment
             app.ReadFrom(master)
+            Dim starts As List(Of DateTime) = If(master.HasRecurrence, app.Recurrence.Starts(app.StartTime), New List(Of DateTime))
+            If index < 1 OrElse index > starts.Count Then
+                Throw New ServiceRequestException("Occurrence index is out of recurrence range.")
+            End If
+            app.EndTime = starts(index - 1) + (app.EndTime - app.StartTime)
+            app.StartTime = starts(index - 1)
             app.Recurrence = Nothing
             app._instanceType = InstanceType.Occurrence
             app.ItemId = New ItemId(master.Id & ".o" & index.ToString(CultureInfo.InvariantCulture), master.ChangeKey)
             Return app
+        End Function
+
+        ''' <summary>All occurrences of a recurring master record.</summary>
+        Friend Shared Function Occurrences(master As ItemRecord) As List(Of Appointment)
+            Dim app As Appointment = CType(Item.FromRecord(master), Appointment)
+            Return Enumerable.Range(1, app.Recurrence.Starts(app.StartTime).Count).Select(Function(i) Occurrence(master, i)).ToList()
         End Function
     End Class
 

@@ -235,7 +235,7 @@ Namespace Independentsoft.Exchange
             Return DeleteItem(itemId, DeleteType.HardDelete)
         End Function
 
-        ''' <summary>Deletes the item (an occurrence id deletes its one-occurrence series).</summary>
+        ''' <summary>Deletes the item (an occurrence id deletes its whole series).</summary>
         Public Function DeleteItem(itemId As ItemId, deleteType As DeleteType) As Response
             Return Run(Function(user)
                            Dim mb As MailboxRecord = Nothing
@@ -316,9 +316,8 @@ Namespace Independentsoft.Exchange
                                If calendar Is Nothing Then
                                    found.Add(Item.FromRecord(rec))
                                ElseIf rec.Type = "Appointment" Then
-                                   Dim app As Appointment = CType(Item.FromRecord(rec), Appointment)
-                                   If rec.HasRecurrence Then app = Appointment.Occurrence(rec, 1)
-                                   If app.StartTime < calendar.EndDate AndAlso app.EndTime > calendar.StartDate Then found.Add(app)
+                                   Dim apps As List(Of Appointment) = If(rec.HasRecurrence, Appointment.Occurrences(rec), New List(Of Appointment) From {CType(Item.FromRecord(rec), Appointment)})
+                                   found.AddRange(apps.Where(Function(app) app.StartTime < calendar.EndDate AndAlso app.EndTime > calendar.StartDate))
                                End If
                            Next
                            If calendar IsNot Nothing Then

@@ -183,6 +183,17 @@ Namespace Independentsoft.Exchange
         CentralEuropeanTimeZone
     End Enum
 
+    ''' <summary>The days of a weekly recurrence, numbered as System.DayOfWeek.</summary>
+    Public Enum DayOfWeek
+        Sunday
+        Monday
+        Tuesday
+        Wednesday
+        Thursday
+        Friday
+        Saturday
+    End Enum
+
 #End Region
 
 #Region "Identities and ids"
@@ -502,11 +513,122 @@ Namespace Independentsoft.Exchange
     End Class
 
     ''' <summary>
-    ''' A recurrence. The callers never set a pattern, so a series made with it has one occurrence
-    ''' (the master's own dates).
+    ''' A recurrence: its pattern (daily or weekly) and its range (start date to end date). A series
+    ''' made with a recurrence without both has one occurrence, the master's own dates.
     ''' </summary>
     <Serializable>
     Public Class Recurrence
+        Public Property Pattern As RecurrencePattern
+        Public Property Range As RecurrenceRange
+
+        ''' <summary>The starts of the occurrences of a series whose master starts at first.</summary>
+        Friend Function Starts(first As DateTime) As List(Of DateTime)
+            Dim result As New List(Of DateTime)
+            Dim dates As EndDateRecurrenceRange = TryCast(Range, EndDateRecurrenceRange)
+            If Pattern Is Nothing OrElse dates Is Nothing Then
+                result.Add(first)
+                Return result
+            End If
+            Dim day As DateTime = dates.StartDate.Date
+            Do While day <= dates.EndDate.Date
+                If Pattern.Occurs(day, dates.StartDate.Date) Then result.Add(day.Add(first.TimeOfDay))
+                day = day.AddDays(1)
+            Loop
+            Return result
+        End Function
+
+        Friend Sub WriteTo(rec As ItemRecord)
+            rec.SetProp("Recurrence", "true")
+            If Pattern IsNot Nothing Then
+                Dim weekly As WeeklyRecurrencePattern = TryCast(Pattern, WeeklyRecurrencePattern)
+                rec.SetProp("RecurrencePattern", If(weekly Is Nothing, "Daily", "Weekly"))
+                rec.SetProp("RecurrenceInterval", Pattern.Interval.ToString(CultureInfo.InvariantCulture))
+                If weekly IsNot Nothing Then rec.SetProp("RecurrenceDays", String.Join(",", weekly.DaysOfWeek))
+            End If
+            Dim dates As EndDateRecurrenceRange = TryCast(Range, EndDateRecurrenceRange)
+            If dates IsNot Nothing Then
+                rec.SetProp("RecurrenceStart", dates.StartDate.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture))
+                rec.SetProp("RecurrenceEnd", dates.EndDate.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture))
+            End If
+        End Sub
+
+        Friend Shared Function FromRecord(rec As ItemRecord) As Recurrence
+            Dim result As New Recurrence
+            Dim interval As Integer = CInt(If(rec.GetProp("RecurrenceInterval"), "1"))
+            Select Case rec.GetProp("RecurrencePattern")
+                Case "Daily"
+                    result.Pattern = New DailyRecurrencePattern(interval)
+                Case "Weekly"
+                    result.Pattern = New WeeklyRecurrencePattern(interval, rec.GetProp("RecurrenceDays").Split(","c).Select(Function(d) CType([Enum].Parse(GetType(DayOfWeek), d), DayOfWeek)).ToList())
+            End Select
+            If rec.GetProp("RecurrenceEnd") IsNot Nothing Then
+                result.Range = New EndDateRecurrenceRange(DateTime.Parse(rec.GetProp("RecurrenceStart"), CultureInfo.InvariantCulture), DateTime.Parse(rec.GetProp("RecurrenceEnd"), CultureInfo.InvariantCulture))
+            End If
+            Return result
+        End Function
+    End Class
+
+    ''' <summary>How often a series recurs: every Interval days or weeks.</summary>
+    <Serializable>
+    Public MustInherit Class RecurrencePattern
+        Friend ReadOnly Interval As Integer
+
+        Protected Sub New(interval As Integer)
+            Me.Interval = Math.Max(1, interval)
+        End Sub
+
+        ''' <summary>Whether the series starting on start has an occurrence on day.</summary>
+        Friend MustOverride Function Occurs(day As DateTime, start As DateTime) As Boolean
+    End Class
+
+    <Serializable>
+    Public Class DailyRecurrencePattern
+        Inherits RecurrencePattern
+
+        Public Sub New(interval As Integer)
+            MyBase.New(interval)
+        End Sub
+
+        Friend Overrides Function Occurs(day As DateTime, start As DateTime) As Boolean
+            Return (day - start).Days Mod Interval = 0
+        End Function
+    End Class
+
+    ''' <summary>On the given days of every Interval-th week, weeks counted from the series start.</summary>
+    <Serializable>
+    Public Class WeeklyRecurrencePattern
+        Inherits RecurrencePattern
+        Friend ReadOnly DaysOfWeek As List(Of DayOfWeek)
+
+        Public Sub New(interval As Integer, daysOfWeek As IList(Of DayOfWeek))
+            MyBase.New(interval)
+            Me.DaysOfWeek = New List(Of DayOfWeek)(daysOfWeek)
+        End Sub
+
+        Friend Overrides Function Occurs(day As DateTime, start As DateTime) As Boolean
+            Return DaysOfWeek.Contains(CType(day.DayOfWeek, DayOfWeek)) AndAlso ((day - start).Days \ 7) Mod Interval = 0
+        End Function
+    End Class
+
+    <Serializable>
+    Public MustInherit Class RecurrenceRange
+        Friend ReadOnly StartDate As DateTime
+
+        Protected Sub New(startDate As DateTime)
+            Me.StartDate = startDate
+        End Sub
+    End Class
+
+    ''' <summary>From the start date to the end date, both included.</summary>
+    <Serializable>
+    Public Class EndDateRecurrenceRange
+        Inherits RecurrenceRange
+        Friend ReadOnly EndDate As DateTime
+
+        Public Sub New(startDate As DateTime, endDate As DateTime)
+            MyBase.New(startDate)
+            Me.EndDate = endDate
+        End Sub
     End Class
 
 #End Region

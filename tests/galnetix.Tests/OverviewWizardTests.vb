@@ -112,6 +112,36 @@ Public Class OverviewWizardTests
         End Using
     End Sub
 
+    ' New series (default.aspx → OofActionSerie.aspx → OofAction2 → OofAction3): a weekly series over
+    ' three weeks is one recurring item in the service calendar, listed as its three occurrences.
+    <Fact>
+    Public Sub NewSeriesSavesWeeklySeriesListedAsItsOccurrences()
+        Dim subject As String = "Weekly " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim first As Date = Today.AddDays(260 + New Random().Next(100))
+        Using s As WebSession = _site.SignIn("anna")
+            s.Get("default.aspx")
+            s.Click("btnNewSerie")
+            Assert.EndsWith("/OofActionSerie.aspx", s.Url.AbsolutePath)
+            s.SetField("cboSubject", subject)
+            s.SetField("jsccStartDate", Day(first))
+            s.SetField("jsccEndDate", Day(first))
+            s.SetField("jsccSwitchDate", Day(first))
+            s.SetField("cboPattern", "Weekly")
+            s.SetField("jsccSerieEndDate", Day(first.AddDays(14)))
+            s.Click("btnSave")
+            s.Click("btnSave")
+            s.Click("btnSave")
+            Assert.EndsWith("/Default.aspx", s.Url.AbsolutePath)
+
+            Assert.Equal({0, 7, 14}.Select(Function(d) first.AddDays(d).ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)),
+                         Rows(s).FindAll(Function(r) r(0).StartsWith(subject & " ")).Select(Function(r) r(1)))
+            Dim series As XElement = Assert.Single(Mailbox("oofservice@galnetix.test").Element("items").Elements("item"),
+                                                   Function(i) i.Elements("p").Any(Function(p) p.Value.Contains("|" & subject & "|")))
+            Dim prop = Function(name As String) series.Elements("p").Single(Function(p) p.Attribute("n").Value = name).Value
+            Assert.Equal({"Weekly", Day(first), Day(first.AddDays(14))}, {prop("RecurrencePattern"), prop("RecurrenceStart"), prop("RecurrenceEnd")})
+        End Using
+    End Sub
+
     ' Service_Appointment_GetConflicts: inside, enclosing, overlapping start and end are refused
     ' on OofAction's Save; a period right after the absence is not.
     <Fact>

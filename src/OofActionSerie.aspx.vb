@@ -1,0 +1,48 @@
+Imports Independentsoft.Exchange
+Imports Telerik.Web.UI
+
+''' <summary>
+''' The first step of a series absence: OofActionPage's first step (subject, dates and times of the
+''' first occurrence, time zone, template, switch time) plus the pattern of the series, daily or
+''' weekly, and the date it ends. Next and Cancel go where OofAction's go; in EditData the series
+''' item being edited is shown as OofActionPage shows it.
+''' </summary>
+Public Class OofActionSeriePage
+    Inherits OofActionPage
+
+    ' Runs after OofActionPage's Page_Load, which has filled the common fields.
+    Private Sub OofActionSeriePage_Load(sender As Object, e As EventArgs) Handles Me.Load
+        lblSerieEnd.Text = clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sEndBy)
+
+        If Not IsPostBack Then
+            pnlSerie.Visible = gSettings.ActionMode = CloudSettings.myMode.NewSerieData
+            If pnlSerie.Visible Then
+                ltActionHeader.Text = clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.lblMsgCreateRecurringAppointment)
+            Else
+                ltActionHeader.Text = clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.lblMsgEditRecurringAppointment)
+            End If
+
+            cboPattern.Items.Add(New RadComboBoxItem(clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sWeekly), "Weekly"))
+            cboPattern.Items.Add(New RadComboBoxItem(clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sDaily), "Daily"))
+            jsccSerieEndDate.SelectedDate = gSettings.Item.From.AddMonths(1)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' OofActionPage's FillItem, then the series: every day or every week on the start's weekday,
+    ''' from the first occurrence's start date to the end date.
+    ''' </summary>
+    Public Overrides Sub FillItem(sMailBox As String)
+        MyBase.FillItem(sMailBox)
+
+        Dim recurrence As New Recurrence
+        If cboPattern.SelectedValue = "Daily" Then
+            recurrence.Pattern = New DailyRecurrencePattern(1)
+        Else
+            recurrence.Pattern = New WeeklyRecurrencePattern(1, New List(Of Independentsoft.Exchange.DayOfWeek) From {CType(gSettings.Item.From.DayOfWeek, Independentsoft.Exchange.DayOfWeek)})
+        End If
+        recurrence.Range = New EndDateRecurrenceRange(gSettings.Item.From, jsccSerieEndDate.SelectedDate.Value)
+        gSettings.globalRecurrence = recurrence
+    End Sub
+
+End Class
