@@ -1,6 +1,16 @@
 <%@ Page Title="Overview" MasterPageFile="~/MasterPageLayout.Master" AutoEventWireup="false" CodeBehind="default.aspx.vb" Inherits="galnetix.DefaultPage" %>
 <asp:Content ContentPlaceHolderID="Content" runat="server">
-    <telerik:RadCodeBlock ID="RadCodeBlock1" runat="server"></telerik:RadCodeBlock>
+    <telerik:RadCodeBlock ID="RadCodeBlock1" runat="server">
+        <script type="text/javascript">
+            // Context menu of a row: showPreview takes up the row's absence and names the page to open.
+            function ContextMenu_ItemClicked(sender, args) {
+                var id = args.get_targetElement().getAttribute("data-ItemID");
+                if (id) PageMethods.showPreview(id, ["DisplayPreview", "SetDate", "EditItem"][args.get_item().get_index()], function (answer) {
+                    location.href = answer.split("URL: ").pop();
+                });
+            }
+        </script>
+    </telerik:RadCodeBlock>
     <telerik:RadAjaxManager ID="RadAjaxManger1" runat="server" />
     <telerik:RadAjaxLoadingPanel ID="RadAjaxLoadingPanel1" runat="server" />
 
@@ -82,7 +92,7 @@
     </div>
 
     <telerik:RadGrid ID="gvAppointments" runat="server" AutoGenerateColumns="false" AllowSorting="true">
-        <MasterTableView DataKeyNames="ItemID">
+        <MasterTableView DataKeyNames="ItemID" ClientDataKeyNames="ItemID">
             <Columns>
                 <telerik:GridBoundColumn DataField="notes" UniqueName="Notes" HeaderText="Subject" />
                 <telerik:GridBoundColumn DataField="from" UniqueName="from" HeaderText="Start date" DataFormatString="{0:d}" />
@@ -100,7 +110,10 @@
         </MasterTableView>
     </telerik:RadGrid>
 
-    <telerik:RadContextMenu ID="ContextMenu" runat="server">
+    <telerik:RadContextMenu ID="ContextMenu" runat="server" OnClientItemClicked="ContextMenu_ItemClicked">
+        <Targets>
+            <telerik:ContextMenuTagNameTarget TagName="tr" />
+        </Targets>
         <Items>
             <telerik:RadMenuItem Text="Show message" Value="Preview" />
             <telerik:RadMenuItem Text="Set out of office" Value="SetOOF" />

@@ -318,6 +318,10 @@ Namespace Telerik.Web.UI
         <TypeConverter(GetType(StringArrayConverter))>
         Public Property DataKeyNames As String() = New String() {}
 
+        ''' <summary>The data keys each row carries to the client (attributes data-&lt;name&gt;).</summary>
+        <TypeConverter(GetType(StringArrayConverter))>
+        Public Property ClientDataKeyNames As String() = New String() {}
+
         Public Property CommandItemDisplay As GridCommandItemDisplay = GridCommandItemDisplay.None
 
         Public Property NoMasterRecordsText As String = "No records to display."
@@ -480,6 +484,13 @@ Namespace Telerik.Web.UI
 
         Friend Sub New(grid As RadGrid, itemIndex As Integer)
             MyBase.New(grid, itemIndex, GridItemType.Item)
+        End Sub
+
+        Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
+            MyBase.AddAttributesToRender(writer)
+            For Each n As String In Grid.MasterTableView.ClientDataKeyNames
+                writer.AddAttribute("data-" & n, Convert.ToString(GetDataKeyValue(n), CultureInfo.InvariantCulture))
+            Next
         End Sub
 
         ''' <summary>The cell of the column with this unique name.</summary>

@@ -344,6 +344,11 @@ Namespace Telerik.Web.UI
             writer.AddAttribute(HtmlTextWriterAttribute.Type, "submit")
             writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID)
             writer.AddAttribute(HtmlTextWriterAttribute.Value, Text)
+            ' The group's client validators run before the post, as asp:Button has them run.
+            If CausesValidation AndAlso Page IsNot Nothing AndAlso Page.GetValidators(ValidationGroup).Count > 0 Then
+                writer.AddAttribute(HtmlTextWriterAttribute.Onclick, Page.ClientScript.GetPostBackEventReference(
+                    New PostBackOptions(Me) With {.PerformValidation = True, .ValidationGroup = ValidationGroup, .ClientSubmit = False}, True))
+            End If
             MyBase.AddAttributesToRender(writer)
         End Sub
 

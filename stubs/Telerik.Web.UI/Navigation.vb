@@ -129,9 +129,40 @@ Namespace Telerik.Web.UI
         End Sub
     End Class
 
-    ''' <summary>A context menu: the same list of links.</summary>
+    ''' <summary>Elements of this tag name open the context menu on a right-click.</summary>
+    Public Class ContextMenuTagNameTarget
+        Public Property TagName As String = ""
+    End Class
+
+    ''' <summary>
+    ''' A context menu: the same list of links, hidden until a right-click on a target opens it there; a
+    ''' click on an item calls the function OnClientItemClicked(menu, args) with args.get_item().get_index()
+    ''' and args.get_targetElement() (the right-clicked target).
+    ''' </summary>
     Public Class RadContextMenu
         Inherits RadMenu
+
+        <PersistenceMode(PersistenceMode.InnerProperty)>
+        Public ReadOnly Property Targets As New Collection(Of ContextMenuTagNameTarget)()
+
+        Public Property OnClientItemClicked As String = ""
+
+        Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
+            writer.AddStyleAttribute(HtmlTextWriterStyle.Display, "none")
+            writer.AddStyleAttribute(HtmlTextWriterStyle.Position, "absolute")
+            MyBase.AddAttributesToRender(writer)
+        End Sub
+
+        Protected Overrides Sub Render(writer As HtmlTextWriter)
+            MyBase.Render(writer)
+            writer.Write("<script type=""text/javascript"">(function (m, tags, clicked) {" &
+                " var target; document.addEventListener('contextmenu', function (e) { var t = tags && e.target.closest(tags); if (!t) return;" &
+                " e.preventDefault(); target = t; m.style.left = e.pageX + 'px'; m.style.top = e.pageY + 'px'; m.style.display = 'block'; });" &
+                " document.addEventListener('click', function () { m.style.display = 'none'; });" &
+                " m.querySelectorAll(':scope > ul > li').forEach(function (li, i) { li.addEventListener('click', function () {" &
+                " if (window[clicked]) window[clicked](m, { get_item: function () { return { get_index: function () { return i; } }; }, get_targetElement: function () { return target; } }); }); });" &
+                " })(document.getElementById('" & ClientID & "'), '" & String.Join(",", Targets.Select(Function(t) t.TagName)) & "', '" & OnClientItemClicked & "');</script>")
+        End Sub
     End Class
 
     Public Class NavigationNode

@@ -95,11 +95,7 @@ Public Class MailboxLayoutTests
         Dim id As String = Mailbox("oofservice@galnetix.test").Root.Element("items").Elements("item").
             First(Function(i) i.Attribute("type").Value = "Appointment" AndAlso i.Elements("p").Any(Function(p) p.Attribute("n").Value = "Subject" AndAlso p.Value = "carla@galnetix.test")).Attribute("id").Value
         Using s As WebSession = _site.SignIn("carla")
-            Using client As New Http.HttpClient(New Http.HttpClientHandler With {.CookieContainer = s.Cookies})
-                Dim answer As String = client.PostAsync(New Uri(_site.BaseUrl, "default.aspx/showPreview"),
-                    New Http.StringContent("{""exchangeId"":""" & id & """,""sMode"":""SetGroup""}", System.Text.Encoding.UTF8, "application/json")).Result.Content.ReadAsStringAsync().Result
-                Assert.Equal("{""d"":""OofActionGroup.aspx""}", answer)
-            End Using
+            Assert.Equal("{""d"":""OofActionGroup.aspx""}", s.PostJson("default.aspx/showPreview", "{""exchangeId"":""" & id & """,""sMode"":""SetGroup""}"))
             s.Get("OofActionGroup.aspx")
             Assert.EndsWith("/OofActionGroup.aspx", s.Url.AbsolutePath)
             s.Click("btnSearchOpen")

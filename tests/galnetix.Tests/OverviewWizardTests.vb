@@ -34,7 +34,7 @@ Public Class OverviewWizardTests
     ' The overview grid's rows as cell texts; the first cell starts with the subject.
     Private Shared Function Rows(s As WebSession) As List(Of String())
         Return Regex.Matches(s.Html, "<tr id=""[^""]*_gvAppointments_r\d+""[^>]*>(.*?)</tr>", RegexOptions.Singleline).Cast(Of Match).
-            Select(Function(r) Regex.Matches(r.Groups(1).Value, "<td>(.*?)</td>").Cast(Of Match).Select(Function(c) WebUtility.HtmlDecode(Regex.Replace(c.Groups(1).Value, "<[^>]+>", " "))).ToArray()).ToList()
+            Select(Function(r) Regex.Matches(r.Groups(1).Value, "<td[^>]*>(.*?)</td>").Cast(Of Match).Select(Function(c) WebUtility.HtmlDecode(Regex.Replace(c.Groups(1).Value, "<[^>]+>", " "))).ToArray()).ToList()
     End Function
 
     Private Shared Function RowOf(s As WebSession, subject As String) As Integer
@@ -93,6 +93,14 @@ Public Class OverviewWizardTests
             s.Click("btnSave")
             s.Click("btnSave")
             Assert.EndsWith("/Default.aspx", s.Url.AbsolutePath)
+
+            ' The row's context menu: the absence's id from the row (data-ItemID) to showPreview, whose
+            ' EditItem names the wizard's first step, which then shows this absence.
+            Dim itemId As String = Regex.Match(s.Html, "<tr [^>]*data-ItemID=""([^""]+)""[^>]*>\s*<td>" & subject).Groups(1).Value
+            Assert.Equal("{""d"":""oofaction.aspx""}", s.PostJson("default.aspx/showPreview", "{""exchangeId"":""" & itemId & """,""sMode"":""EditItem""}"))
+            s.Get("oofaction.aspx")
+            Assert.Equal(subject, s.Fields.First(Function(f) f.Key.EndsWith("$cboSubject")).Value)
+            s.Get("default.aspx")
 
             s.Click("gvAppointments", "EditAppointment$" & RowOf(s, subject))
             Assert.EndsWith("/OofAction.aspx", s.Url.AbsolutePath)

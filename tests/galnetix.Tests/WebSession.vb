@@ -62,6 +62,13 @@ Public Class WebSession
         Return Post(posted)
     End Function
 
+    ''' <summary>Posts JSON to a page method (page.aspx/method) as the page's script does; returns the answer.</summary>
+    Public Function PostJson(path As String, json As String) As String
+        Using answer As HttpResponseMessage = _client.PostAsync(New Uri(Url, path), New StringContent(json, Encoding.UTF8, "application/json")).Result
+            Return answer.Content.ReadAsStringAsync().Result
+        End Using
+    End Function
+
     Private Function Post(posted As Dictionary(Of String, String)) As HttpStatusCode
         Dim body As String = String.Join("&", posted.Select(Function(f) WebUtility.UrlEncode(f.Key) & "=" & WebUtility.UrlEncode(f.Value)))
         Return Send(New HttpRequestMessage(HttpMethod.Post, _action) With {
