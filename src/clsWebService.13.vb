@@ -303,8 +303,11 @@ Partial Public Class clsWebService
                     End Try
                 Next
                 ' The stored data are the series' (its first occurrence): an occurrence's dates and
-                ' switch time are moved by its distance from the series start.
-                Dim shift As TimeSpan = myServiceAppointment.StartTime - Service_Get_Item_Appointment(New RecurringMasterItemId(myServiceAppointment.ItemId.Id, myServiceAppointment.ItemId.ChangeKey)).StartTime
+                ' switch time are moved by its distance from the series start, and its master is
+                ' kept, as Service_Appointments_Get_by_ItemID_With_ChangeKey reads it.
+                Dim master As Appointment = Service_Get_Item_Appointment(New RecurringMasterItemId(myServiceAppointment.ItemId.Id, myServiceAppointment.ItemId.ChangeKey))
+                Userpropertiesinfo.MasterKey = master.ItemId.Id
+                Dim shift As TimeSpan = myServiceAppointment.StartTime - master.StartTime
                 Userpropertiesinfo.From = Userpropertiesinfo.From.Add(shift)
                 Userpropertiesinfo.To = Userpropertiesinfo.To.Add(shift)
                 Userpropertiesinfo.Switchfrom = Userpropertiesinfo.Switchfrom.Add(shift)
@@ -465,7 +468,7 @@ Partial Public Class clsWebService
 
             End If
 
-            If myAP.InstanceType = InstanceType.Occurrence = True Then
+            If myAP.InstanceType = InstanceType.Master Then
 
                 Dim occurrence As New OccurrenceItemId(myAP.ItemId.Id, myAP.ItemId.ChangeKey)
                 ' Occurrence indexes are tried from 1 to 50. The first one that throws, usually an

@@ -147,6 +147,12 @@ Public Class OverviewWizardTests
                                                    Function(i) i.Elements("p").Any(Function(p) p.Value.Contains("|" & subject & "|")))
             Dim prop = Function(name As String) series.Elements("p").Single(Function(p) p.Attribute("n").Value = name).Value
             Assert.Equal({"Weekly", Day(first), Day(first.AddDays(14))}, {prop("RecurrencePattern"), prop("RecurrenceStart"), prop("RecurrenceEnd")})
+
+            ' The row menu's preview of the second occurrence shows that occurrence.
+            Dim second As String = Regex.Matches(s.Html, "<tr [^>]*data-ItemID=""([^""]+)""[^>]*>\s*<td>" & subject)(1).Groups(1).Value
+            s.PostJson("default.aspx/showPreview", "{""exchangeId"":""" & second & """,""sMode"":""DisplayPreview""}")
+            Assert.Equal(HttpStatusCode.OK, s.Get("oofaction3.aspx"))
+            Assert.Contains(first.AddDays(7).ToString("dd.MM.yyyy", CultureInfo.InvariantCulture), s.Html)
         End Using
     End Sub
 
