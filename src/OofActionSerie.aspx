@@ -89,4 +89,19 @@
     </asp:Panel>
     </telerik:RadAjaxPanel>
     <telerik:RadAjaxLoadingPanel ID="RadAjaxLoadingPanel1" runat="server" />
+    <telerik:RadCodeBlock runat="server">
+        <script type="text/javascript">
+            // Before the step is posted: no end before the start, no switch date after the start, and a
+            // switch date more than 5 days before the start only when confirmed.
+            (function (save) {
+                var day = function (id) { var input = document.querySelector("input[id$=_" + id + "]"); return input && input.value ? Date.parse(input.value) : NaN; };
+                if (save) save.addEventListener("click", function (e) {
+                    var start = day("jsccStartDate"), end = day("jsccEndDate"), switchDate = day("jsccSwitchDate");
+                    if (end < start) { alert("<%= HttpUtility.JavaScriptStringEncode(sStartDateAfterEndDate) %>"); e.preventDefault(); }
+                    else if (switchDate > start) { alert("<%= HttpUtility.JavaScriptStringEncode(sSwitchDateAfterStart) %>"); e.preventDefault(); }
+                    else if (start - switchDate > 5 * 86400000 && !confirm("<%= HttpUtility.JavaScriptStringEncode(sSwitchDateTooEarly) %>")) e.preventDefault();
+                });
+            })(document.querySelector("[id$=_btnSave]"));
+        </script>
+    </telerik:RadCodeBlock>
 </asp:Content>

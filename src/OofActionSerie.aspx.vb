@@ -10,6 +10,14 @@ Imports Telerik.Web.UI
 Public Class OofActionSeriePage
     Inherits OofActionPage
 
+    ' OofActionPage's Page_Load clears gSettings.globalRecurrence for a new item. The series that
+    ' Next built is kept here, so that Previous shows it again.
+    Private _builtRecurrence As Recurrence
+
+    Private Sub OofActionSeriePage_PreLoad(sender As Object, e As EventArgs) Handles Me.PreLoad
+        _builtRecurrence = gSettings.globalRecurrence
+    End Sub
+
     ' Runs after OofActionPage's Page_Load, which has filled the common fields.
     Private Sub OofActionSeriePage_Load(sender As Object, e As EventArgs) Handles Me.Load
         lblSerieEnd.Text = clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sEndBy)
@@ -24,7 +32,13 @@ Public Class OofActionSeriePage
 
             cboPattern.Items.Add(New RadComboBoxItem(clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sWeekly), "Weekly"))
             cboPattern.Items.Add(New RadComboBoxItem(clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sDaily), "Daily"))
+            cboPattern.SelectedIndex = 0
             jsccSerieEndDate.SelectedDate = gSettings.Item.From.AddMonths(1)
+            ' Back from a later step: the pattern and end date that Next built.
+            If gSettings.Action1Done AndAlso TypeOf _builtRecurrence?.Range Is EndDateRecurrenceRange Then
+                If TypeOf _builtRecurrence.Pattern Is DailyRecurrencePattern Then cboPattern.SelectedValue = "Daily"
+                jsccSerieEndDate.SelectedDate = CType(_builtRecurrence.Range, EndDateRecurrenceRange).EndDate
+            End If
         End If
     End Sub
 

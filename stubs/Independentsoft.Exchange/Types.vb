@@ -623,7 +623,7 @@ Namespace Independentsoft.Exchange
     <Serializable>
     Public Class EndDateRecurrenceRange
         Inherits RecurrenceRange
-        Friend ReadOnly EndDate As DateTime
+        Public ReadOnly EndDate As DateTime
 
         Public Sub New(startDate As DateTime, endDate As DateTime)
             MyBase.New(startDate)

@@ -156,6 +156,34 @@ Public Class OverviewWizardTests
         End Using
     End Sub
 
+    ' Previous from step 2 of a daily series shows the series page with Daily and its end date, and
+    ' Next from there still saves the daily series.
+    <Fact>
+    Public Sub SeriesPageKeepsPatternAndEndDateOnPrevious()
+        Dim subject As String = "Daily " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim first As Date = Today.AddDays(246 + New Random().Next(12))
+        Using s As WebSession = _site.SignIn("anna")
+            s.Get("default.aspx")
+            s.Click("btnNewSerie")
+            Assert.Equal("Weekly", s.Fields.First(Function(f) f.Key.EndsWith("$cboPattern")).Value)
+            s.SetField("cboSubject", subject)
+            s.SetField("jsccStartDate", Day(first))
+            s.SetField("jsccEndDate", Day(first))
+            s.SetField("jsccSwitchDate", Day(first))
+            s.SetField("cboPattern", "Daily")
+            s.SetField("jsccSerieEndDate", Day(first.AddDays(2)))
+            s.Click("btnSave")
+            s.Click("btnPrevious")
+            Assert.EndsWith("/OofActionSerie.aspx", s.Url.AbsolutePath)
+            Assert.Equal({"Daily", Day(first.AddDays(2))}, {"$cboPattern", "$jsccSerieEndDate"}.Select(Function(n) s.Fields.First(Function(f) f.Key.EndsWith(n)).Value))
+            s.Click("btnSave")
+            s.Click("btnSave")
+            s.Click("btnSave")
+            Assert.Equal({0, 1, 2}.Select(Function(d) first.AddDays(d).ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)),
+                         Rows(s).FindAll(Function(r) r(0).StartsWith(subject & " ")).Select(Function(r) r(1)))
+        End Using
+    End Sub
+
     ' Service_Appointment_GetConflicts: inside, enclosing, overlapping start and end are refused
     ' on OofAction's Save; a period right after the absence is not.
     <Fact>
