@@ -233,6 +233,7 @@ Public Class ADCache
                         ' add new properties
                         _container.TimeDictionary.Add(key, obj.WhenChanged)
                         _container.PropDictionary.Add(key, newprops)
+                        hasChanged = True
 
                     End Try
 
