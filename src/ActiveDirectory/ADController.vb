@@ -58,7 +58,7 @@ Public Class ADController
         Dim hexValue As Byte, hex As New StringBuilder()
 
         For Each hexValue In md5Provider.Hash
-            hex.Append([String].Format("{0:X1}", hexValue))
+            hex.Append([String].Format("{0:X2}", hexValue))
         Next
         _md5 = hex.ToString()
     End Sub
@@ -118,7 +118,7 @@ Public Class ADController
                 End Using
             Catch ex As Exception
                 Dim t = String.Format("LDAP://{0}/{1}", controller, GetAdDomainString(domain))
-                Using rse As New DirectoryEntry(String.Format("LDAP://{0}/{1}", controller, GetAdDomainString(domain)), userName, password, AuthenticationTypes.Encryption)
+                Using rse As New DirectoryEntry(String.Format("LDAP://{0}/RootDSE", controller), userName, password, AuthenticationTypes.Encryption)
                     rse.RefreshCache()
                     adc.UpdateRootDSEValues(rse)
                 End Using
@@ -159,13 +159,15 @@ Public Class ADController
         _domainControllersIp = New Dictionary(Of String, IPHostEntry)()
         Using ou As DirectoryEntry = GetEntry([String].Format("LDAP://OU=Domain Controllers,{0}", _
             _defaultNamingContext))
-            For Each sr As SearchResult In Search(ou, "(&(objectClass=computer))", SearchScope.Subtree)
+            Using results As SearchResultCollection = Search(ou, "(&(objectClass=computer))", SearchScope.Subtree)
+            For Each sr As SearchResult In results
                 Using dc As DirectoryEntry = sr.GetDirectoryEntry()
                     Dim controllerHostName = dc.Properties("dnsHostName").Cast(Of Object)().Select(Function(v) v.ToString()).First()
                     domainControllers.Add(controllerHostName)
                     _domainControllersIp.Add(controllerHostName, Dns.GetHostEntry(controllerHostName))
                 End Using
             Next
+            End Using
         End Using
         _domainControllers = domainControllers.ToArray()
         ' The server that answered the RootDSE read goes first. If it was not found under the
@@ -248,11 +250,13 @@ Public Class ADController
         Dim exchangeServers As New List(Of ADExchangeServer)()
         Log.Trace("Getting list of domain Exchange Servers")
         Using configuration As DirectoryEntry = GetConfigurationDirectoryObject()
-            For Each sr As SearchResult In Search(configuration, "(objectClass=msExchExchangeServer)", SearchScope.Subtree)
+            Using results As SearchResultCollection = Search(configuration, "(objectClass=msExchExchangeServer)", SearchScope.Subtree)
+            For Each sr As SearchResult In results
                 Using exchangeServer As DirectoryEntry = sr.GetDirectoryEntry()
                     exchangeServers.Add(ADExchangeServer.GetExchangeServer(exchangeServer, ADCache))
                 End Using
             Next
+            End Using
         End Using
         exchangeServers.ForEach(Sub(exchangeServer)
                                     Log.Trace("{0};{1};{2}", exchangeServer.Name, exchangeServer.DisplayName, exchangeServer.DistinguishedName)
@@ -308,7 +312,7 @@ Public Class ADController
         ' server fail now rather than on first property access. The failure of the last method is
         ' rethrown.
         For Each authType In AuthTypes
-            Dim de As DirectoryEntry
+            Dim de As DirectoryEntry = Nothing
             Try
                 de = New DirectoryEntry(path, _domain + "\" + _userName, _password, authType)
                 de.RefreshCache()
@@ -317,6 +321,7 @@ Public Class ADController
                 ChangeAuthTypeOrder(authType)
                 Return de
             Catch ex As Exception
+                If de IsNot Nothing Then de.Dispose()
                 If authType = AuthTypes.Last() Then
                     Throw
                 End If
@@ -471,11 +476,13 @@ Public Class ADController
     Public Shared Function SearchADObjects(searchRoot As DirectoryEntry, filter As String, _
     searchScope As SearchScope) As List(Of ADObject)
         Dim adObjects As New List(Of ADObject)()
-        For Each sr As SearchResult In Search(searchRoot, filter, searchScope)
+        Using results As SearchResultCollection = Search(searchRoot, filter, searchScope)
+        For Each sr As SearchResult In results
             Using de As DirectoryEntry = sr.GetDirectoryEntry()
                 adObjects.Add(ADObject.GetObject(de))
             End Using
         Next
+        End Using
 
         Return adObjects
     End Function
@@ -499,7 +506,7 @@ Public Class ADController
     ''' rethrown unchanged.
     ''' </summary>
     Public Shared Function Search(searchRoot As DirectoryEntry, filter As String, searchScope As SearchScope) As SearchResultCollection
-        Dim searcher As New DirectorySearcher()
+        Using searcher As New DirectorySearcher()
         Dim result As SearchResultCollection = Nothing
 
         Try
@@ -516,6 +523,7 @@ Public Class ADController
                 filter, searchRoot.Path, searchScope)
             Throw
         End Try
+        End Using
     End Function
 
     Public Shared Function SearchOne(searchRoot As DirectoryEntry, filter As String, searchScope As SearchScope) As SearchResult
@@ -580,7 +588,7 @@ Public Class ADController
             If GetType(T) Is GetType(String()) Then
                 res = CType(CObj(entry.Properties(propertyName).Cast(Of Object)().Select(Function(v) v.ToString()).ToArray()), T)
             ElseIf GetType(T) Is GetType(Object()) Then
-                res = CType(CObj(entry.Properties(propertyName).Cast(Of Object)()), T)
+                res = CType(CObj(entry.Properties(propertyName).Cast(Of Object)().ToArray()), T)
             Else
                 res = CType(entry.Properties(propertyName).Value, T)
             End If
@@ -662,11 +670,13 @@ Public Class ADController
             query = "(&(objectClass=user)(objectCategory=person)(memberOf=" & EscapeFilterValue(groupPath) & "))"
         End If
         Using domain As DirectoryEntry = GetDomainRootDirectoryObject()
-            For Each sr As SearchResult In Search(domain, query, SearchScope.Subtree)
+            Using results As SearchResultCollection = Search(domain, query, SearchScope.Subtree)
+            For Each sr As SearchResult In results
                 Using u As DirectoryEntry = sr.GetDirectoryEntry()
                     users.Add(ADUser.GetUser(u, ADCache))
                 End Using
             Next
+            End Using
         End Using
         Return users
     End Function
@@ -766,9 +776,11 @@ Public Class ADController
             End SyncLock
         End If
 
-        If result IsNot Nothing AndAlso ADCache IsNot Nothing AndAlso ADCache.InternalEmails.ContainsKey(e) = False Then
+        If result IsNot Nothing AndAlso ADCache IsNot Nothing Then
             SyncLock ADCache.InternalEmails
-                ADCache.InternalEmails.Add(e, ADCache.GetKey(result))
+                If ADCache.InternalEmails.ContainsKey(e) = False Then
+                    ADCache.InternalEmails.Add(e, ADCache.GetKey(result))
+                End If
             End SyncLock
         End If
 
@@ -829,11 +841,13 @@ Public Class ADController
     Public Function GetAllUsers() As List(Of ADUser)
         Dim users As New List(Of ADUser)()
         Using domain As DirectoryEntry = GetDomainRootDirectoryObject()
-            For Each sr As SearchResult In Search(domain, "(objectClass=user)", SearchScope.Subtree)
+            Using results As SearchResultCollection = Search(domain, "(objectClass=user)", SearchScope.Subtree)
+            For Each sr As SearchResult In results
                 Using u As DirectoryEntry = sr.GetDirectoryEntry()
                     users.Add(ADUser.GetUser(u, ADCache))
                 End Using
             Next
+            End Using
         End Using
         Return users
     End Function
@@ -841,11 +855,13 @@ Public Class ADController
     Public Function GetAllGroups() As List(Of ADGroup)
         Dim groups As New List(Of ADGroup)()
         Using domain As DirectoryEntry = GetDomainRootDirectoryObject()
-            For Each sr As SearchResult In Search(domain, "(objectClass=group)", SearchScope.Subtree)
+            Using results As SearchResultCollection = Search(domain, "(objectClass=group)", SearchScope.Subtree)
+            For Each sr As SearchResult In results
                 Using g As DirectoryEntry = sr.GetDirectoryEntry()
                     groups.Add(ADGroup.GetGroup(g, ADCache))
                 End Using
             Next
+            End Using
         End Using
         Return groups
     End Function
@@ -853,11 +869,13 @@ Public Class ADController
     Public Function GetAllOrgUnits() As List(Of ADOrganizationalUnit)
         Dim organizationalUnits As New List(Of ADOrganizationalUnit)()
         Using domain As DirectoryEntry = GetDomainRootDirectoryObject()
-            For Each sr As SearchResult In Search(domain, "(objectClass=organizationalUnit)", SearchScope.Subtree)
+            Using results As SearchResultCollection = Search(domain, "(objectClass=organizationalUnit)", SearchScope.Subtree)
+            For Each sr As SearchResult In results
                 Using ou As DirectoryEntry = sr.GetDirectoryEntry()
                     organizationalUnits.Add(ADOrganizationalUnit.GetOrganizationalUnit(ou, ADCache))
                 End Using
             Next
+            End Using
         End Using
         Return organizationalUnits
     End Function
@@ -865,11 +883,13 @@ Public Class ADController
     Public Function GetAllMailEnabledUsers() As List(Of ADUser)
         Dim users As New List(Of ADUser)()
         Using domain As DirectoryEntry = GetDomainRootDirectoryObject()
-            For Each sr As SearchResult In Search(domain, "(&(objectClass=user)(mail=*))", SearchScope.Subtree)
+            Using results As SearchResultCollection = Search(domain, "(&(objectClass=user)(mail=*))", SearchScope.Subtree)
+            For Each sr As SearchResult In results
                 Using u As DirectoryEntry = sr.GetDirectoryEntry()
                     users.Add(ADUser.GetUser(u, ADCache))
                 End Using
             Next
+            End Using
         End Using
         Return users
     End Function
@@ -924,13 +944,14 @@ Public Class ADController
                     directorySearcher.SearchRoot = domain
                     directorySearcher.Filter = "(&(distinguishedName=" + EscapeFilterValue(memberPath) + ")(memberOf=" + EscapeFilterValue(groupPath) + "))"
                     directorySearcher.SearchScope = SearchScope.Subtree
-                    Dim searchResultCollection As SearchResultCollection = directorySearcher.FindAll()
+                    Using searchResultCollection As SearchResultCollection = directorySearcher.FindAll()
 
                     If searchResultCollection.Count > 0 Then
                         Return True
                     Else
                         Return False
                     End If
+                    End Using
                 End Using
             End Using
         End If
@@ -939,12 +960,13 @@ Public Class ADController
     Public Function UpdateCache(whenChanged As Date) As List(Of ADObject)
         Dim result As New List(Of ADObject)()
         Using domain As DirectoryEntry = GetDomainRootDirectoryObject()
-            Dim searchResults As SearchResultCollection = Search(domain, [String].Format("(&(objectClass=user)(objectCategory=person)(objectCategory=group)(whenChanged>{0:yyyyMMddHHmmss}.0z))", whenChanged), SearchScope.Subtree)
+            Using searchResults As SearchResultCollection = Search(domain, [String].Format("(&(|(&(objectClass=user)(objectCategory=person))(objectCategory=group))(whenChanged>{0:yyyyMMddHHmmss}.0z))", whenChanged), SearchScope.Subtree)
             For Each sr As SearchResult In searchResults
                 Using o As DirectoryEntry = sr.GetDirectoryEntry()
                     result.Add(ADObjectFactory.GetADObject(o, ADCache))
                 End Using
             Next
+            End Using
             Return result
         End Using
     End Function
@@ -957,10 +979,12 @@ Public Class ADController
         Dim result As New List(Of ADContainer)()
         Using parent As DirectoryEntry = If(container IsNot Nothing, GetDirectoryEntry(DirectCast(container, ADObject)), GetDomainRootDirectoryObject())
             For Each i As DirectoryEntry In parent.Children
+                Using i
                 Dim ob As ADObject = ADObjectFactory.GetADObject(i, ADCache)
                 If TypeOf ob Is ADContainer Then
                     result.Add(CType(ob, ADContainer))
                 End If
+                End Using
             Next
         End Using
         Return result
