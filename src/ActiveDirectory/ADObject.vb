@@ -215,7 +215,7 @@ Namespace ActiveDirectory
                     If key = "displayName" Then
                         ADController.SetProperty(de, key, Me.GetStringPropertyPublic(key))
                     Else
-                        ADController.SetProperty(de, key, Me.GetStringProperty(key))
+                        ADController.SetProperty(de, key, CStr(Me.GetPropertyPublic(key)))
                     End If
 
                 Next
@@ -455,7 +455,7 @@ Namespace ActiveDirectory
 
         Protected Sub LoadBytesProperties(ByVal de As DirectoryEntry, ByVal propNames() As String)
             For Each propName As String In propNames
-                SetPropertyPublic(propName, ADController.GetProperty(de, propName))
+                SetObjectProperty(propName, ADController.GetProperty(de, propName))
             Next
         End Sub
 
