@@ -130,11 +130,9 @@ Public Class CIMSGraphUserHelper
             If Not item.MemberOf Is Nothing Then
 
                 For i = 0 To item.MemberOf.Count - 1
-                    ' DirectCast needs every MemberOf entry to be a Group. Any other type throws,
-                    ' and the handler below appends the exception message as an entry, keeping the
-                    ' names added before it.
-                    Dim gr = DirectCast(item.MemberOf(i), Microsoft.Graph.Group)
-                    usr.MemberOf.Add(gr.DisplayName)
+                    ' Entries that are not a Group, such as directory roles, are skipped.
+                    Dim gr = TryCast(item.MemberOf(i), Microsoft.Graph.Group)
+                    If gr IsNot Nothing Then usr.MemberOf.Add(gr.DisplayName)
                 Next
             Else
                 usr.MemberOf = New List(Of String)
