@@ -161,7 +161,7 @@ Public Class CIUserHelper
         Next
 
 
-        If Not item("onPremisesExtensionAttributes") Is Nothing Then
+        If Not item("onPremisesExtensionAttributes") Is Nothing AndAlso item("onPremisesExtensionAttributes").Type <> JTokenType.Null Then
 
             For iCount As Integer = 1 To 15
                 retVal(iCount) = ReadExtensionAttributes2022Only(item("onPremisesExtensionAttributes").ToString, "extensionAttribute" & iCount.ToString)
@@ -359,9 +359,13 @@ Public Class CIUserHelper
         For Each jprop In json
             If jprop.Name.EndsWith("_" & aFieldName) Then
                 Dim FVal As JToken = jprop.Value
-                For Each val As JValue In jprop.Value
-                    ReadMultiValueAttributeRS &= val.Value.ToString & " "
-                Next
+                If TypeOf FVal Is JValue Then
+                    ReadMultiValueAttributeRS = FVal.ToString
+                Else
+                    For Each val As JValue In jprop.Value
+                        ReadMultiValueAttributeRS &= val.Value.ToString & " "
+                    Next
+                End If
                 Exit For
             End If
         Next
@@ -379,9 +383,13 @@ Public Class CIUserHelper
         For Each jprop In json
             If jprop.Name.EndsWith("_" & aFieldName) Then
                 Dim FVal As JToken = jprop.Value
-                For Each val As JValue In jprop.Value
-                    ReadMultiValueAttributeRSSemicolon &= val.Value.ToString & ";"
-                Next
+                If TypeOf FVal Is JValue Then
+                    ReadMultiValueAttributeRSSemicolon = FVal.ToString
+                Else
+                    For Each val As JValue In jprop.Value
+                        ReadMultiValueAttributeRSSemicolon &= val.Value.ToString & ";"
+                    Next
+                End If
                 Exit For
             End If
         Next
