@@ -580,7 +580,8 @@ Public Class CloudSettings
             Try
                 If Not cWS.Service_Settings_Read() Then
                     msg = clr(UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.MainSettingsNotFound)
-                    Exit Function
+                    ErrorMessages.Add(msg)
+                    Return False
                 End If
 
                 ' The date is stored only after a successful read, so a later request with the
@@ -632,6 +633,7 @@ Public Class CloudSettings
 
         End If
 
+        Return SettingsReadComplete
     End Function
 
 
