@@ -92,6 +92,8 @@ Partial Public Class clsWebService
                 If Not app.OutOfOffice Then
                     Dim timeFrom As String() = app.TFrom.Split(":".ToCharArray)
                     Dim TimeTo As String() = app.TTo.Split(":".ToCharArray)
+                    Dim computedStartTime As Date = appointment.StartTime
+                    Dim computedEndTime As Date = appointment.EndTime
                     Try
                         ' Recurring entries that are not all-day keep only the date and take their
                         ' time from TFrom/TTo, which are expected as "HH:mm". If parsing fails,
@@ -109,7 +111,8 @@ Partial Public Class clsWebService
 
 
                     Catch ex As Exception
-
+                        appointment.StartTime = computedStartTime
+                        appointment.EndTime = computedEndTime
                     End Try
                 End If
 
@@ -281,6 +284,7 @@ Partial Public Class clsWebService
             ' Pages through matches 100 at a time until the paging offset reaches the total. Each
             ' page reports progress through BgwInfo.
             Do
+                Dim deletedCount As Integer = 0
                 Dim view As New IndexedPageView(indexPointer, IndexBasePoint.Beginning, 100)
                 response = myServiceService.FindItem(sFolderID, AppointmentPropertyPath.AllPropertyPaths, fp, view)
                 For i As Integer = 0 To response.Items.Count - 1
@@ -288,12 +292,13 @@ Partial Public Class clsWebService
                         ' A hard delete, so the old settings contacts do not end up in Deleted
                         ' Items.
                         myServiceService.DeleteItem(response.Items(i).ItemId, DeleteType.HardDelete)
+                        deletedCount += 1
                     End If
                 Next
                 If response.IndexedPagingOffset >= response.TotalItemsInView Then
                     Exit Do
                 End If
-                indexPointer = response.IndexedPagingOffset
+                indexPointer = response.IndexedPagingOffset - deletedCount
                 RaiseEvent BgwInfo(response.IndexedPagingOffset, response.TotalItemsInView)
             Loop
 
