@@ -44,14 +44,14 @@ Public Class FileHelper
             If isGroup Then
                 If Not _cacheJson.ContainsKey("groups-" & customerID) Then
                     json = GetContentFromZip(ex_zip_file)
-                    _cacheJson.Add("groups-" & customerID, json)
+                    If Not String.IsNullOrEmpty(json) Then _cacheJson.Add("groups-" & customerID, json)
                 Else
                     json = _cacheJson("groups-" & customerID)
                 End If
             Else
                 If Not _cacheJson.ContainsKey("users-" & customerID) Then
                     json = GetContentFromZip(ex_zip_file)
-                    _cacheJson.Add("users-" & customerID, json)
+                    If Not String.IsNullOrEmpty(json) Then _cacheJson.Add("users-" & customerID, json)
                 Else
                     json = _cacheJson("users-" & customerID)
                 End If
@@ -89,7 +89,11 @@ Public Class FileHelper
         sFileName = sFileName.Substring(0, sFileName.Length - 4)
         Try
             If File.Exists(sZipFileName) Then
-                Return New String((New StreamReader(ZipFile.OpenRead(sZipFileName).Entries.Where(Function(x) x.Name.Equals(sFileName, StringComparison.InvariantCulture)).FirstOrDefault.Open, Encoding.UTF8).ReadToEnd).ToArray)
+                Using archive As ZipArchive = ZipFile.OpenRead(sZipFileName)
+                    Using sr As New StreamReader(archive.Entries.Where(Function(x) x.Name.Equals(sFileName, StringComparison.InvariantCulture)).FirstOrDefault.Open, Encoding.UTF8)
+                        Return New String(sr.ReadToEnd.ToArray)
+                    End Using
+                End Using
             End If
             Return String.Empty
         Catch ex As Exception
