@@ -12,10 +12,10 @@ Public Class Global_asax
     Dim CurrentLogLevel As LogLevel = LogLevel.Debug
 
     ''' <summary>
-    ''' Because this starts at Now, the getter serves _customersList unrefreshed for the first five
-    ''' minutes. It is Nothing until RefreshCustomerList succeeds.
+    ''' Because this starts at Date.MinValue, the first read of the getter loads _customersList.
+    ''' It is Nothing until a load succeeds.
     ''' </summary>
-    Private Shared _customersRefreshDateTime As Date = Now
+    Private Shared _customersRefreshDateTime As Date = Date.MinValue
     Private Shared _customersList As Dictionary(Of String, Customer)
 
     Public Shared ReadOnly Property customersList As Dictionary(Of String, Customer)
