@@ -21,8 +21,8 @@ Public Class MasterPageLayout
             Dim myRadCbSkins As RadComboBox
             Dim myRadCb As RadComboBox
 
-            ' The check below is a substring test against this comma-joined text, so a skin name
-            ' that appears anywhere in it is kept.
+            ' The check below compares against the entries of this comma-joined text, so only a
+            ' skin name that matches an entry exactly is kept.
             Dim skins As String = "default,metro,metrotouch,bootstrap,glow,material,office2010blue,office2010silver,office2010black,simple,sunset"
             myRadCbSkins = RadSkinManager1.FindControl("SkinChooser")
 
@@ -30,7 +30,7 @@ Public Class MasterPageLayout
             ' Runs backwards so that removing an item does not shift the index of items not yet
             ' checked.
             For i As Integer = myRadCb.Items.Count - 1 To 0 Step -1
-                If (Not skins.Contains(myRadCb.Items(i).Text.ToLower())) Then
+                If (Array.IndexOf(skins.Split(","c), myRadCb.Items(i).Text.ToLower()) < 0) Then
                     myRadCb.Items(i).Remove()
                 End If
             Next
@@ -80,6 +80,9 @@ Public Class MasterPageLayout
                 item1 = New RadComboBoxItem()
                 item1.Text = mySettingsOof.INI_DefineLanguage.Item(i).Description
                 item1.Value = mySettingsOof.INI_DefineLanguage.Item(i).Recognition.ToLower
+                If Session("UserLanguage") = item1.Value AndAlso RadCbLang.Items.FindItemByValue(item1.Value) Is Nothing Then
+                    item1.Selected = True
+                End If
                 RadCbLang.Items.Add(item1)
             Next
 
