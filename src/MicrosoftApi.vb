@@ -68,7 +68,7 @@ Public Class MicrosoftApi
 
     'Logout
     Public Function GetLogoutUrl(ByVal redirectUri As String) As String
-        Return String.Format("https://{0}/common/oauth2/logout?post_logout_redirect_uri={1}", OAuthEndpoint, HttpUtility.UrlDecode(redirectUri))
+        Return String.Format("https://{0}/common/oauth2/logout?post_logout_redirect_uri={1}", OAuthEndpoint, HttpUtility.UrlEncode(redirectUri))
     End Function
 
     'Requesting authtoken
@@ -107,7 +107,11 @@ Public Class MicrosoftApi
                 Dim responseText = wc.UploadString(tokenEndpoint, "POST", reqParams.ToQueryString)
                 Return responseText
             Catch wex As WebException
-                Dim resp = New StreamReader(wex.Response.GetResponseStream()).ReadToEnd()
+                If wex.Response IsNot Nothing Then
+                    Using errResp = wex.Response, reader = New StreamReader(errResp.GetResponseStream())
+                        Dim resp = reader.ReadToEnd()
+                    End Using
+                End If
                 Throw wex
             End Try
         End Using
@@ -177,7 +181,12 @@ Public Class MicrosoftApi
                     Catch wex As WebException
                         ' The token endpoint's error body is read so that it lands in the
                         ' debug log before the exception is rethrown.
-                        Dim resp = New StreamReader(wex.Response.GetResponseStream()).ReadToEnd()
+                        Dim resp As String = wex.Message
+                        If wex.Response IsNot Nothing Then
+                            Using errResp = wex.Response, reader = New StreamReader(errResp.GetResponseStream())
+                                resp = reader.ReadToEnd()
+                            End Using
+                        End If
                         Log.Debug(String.Format("RequestUpdaterTokenJson Error WebException: {0}", resp))
                         Throw wex
                     Catch e As Exception
@@ -210,7 +219,12 @@ Public Class MicrosoftApi
                         Dim responseText = wc1.UploadString(tokenEndpoint, "POST", s)
                         Return responseText
                     Catch wex As WebException
-                        Dim resp = New StreamReader(wex.Response.GetResponseStream()).ReadToEnd()
+                        Dim resp As String = wex.Message
+                        If wex.Response IsNot Nothing Then
+                            Using errResp = wex.Response, reader = New StreamReader(errResp.GetResponseStream())
+                                resp = reader.ReadToEnd()
+                            End Using
+                        End If
                         Log.Debug(String.Format("RequestUpdaterTokenRefreshJson Error WebException: {0}", resp))
                         Throw wex
                     Catch e As Exception
