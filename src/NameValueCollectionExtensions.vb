@@ -37,7 +37,7 @@ Public Module NameValueCollectionExtensions
         For Each key As Object In nvc
             ' A repeated key emits one pair per value. For example, a = {"1","2"} and b = {"x y"}
             ' gives "a=1&a=2&b=x+y".
-            For Each value As Object In nvc.GetValues(key)
+            For Each value As Object In If(nvc.GetValues(key), New String() {})
                 ' Nothing values are skipped, so they produce no pair at all.
                 If value IsNot Nothing Then
                     list.Add(String.Format("{0}={1}", HttpUtility.UrlEncode(key), HttpUtility.UrlEncode(value)))
