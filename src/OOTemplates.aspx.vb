@@ -36,6 +36,7 @@ Public Class DisclaimerEditor
     Protected Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         setLanguage()
+        If IsPostBack AndAlso NameTextBox.ReadOnly Then PageHeaderLiteral.Text = "Edit template"
 
         If Request.QueryString.Get("oofName") Is Nothing Then
             Response.Redirect("Default.aspx", True)
@@ -96,10 +97,13 @@ Public Class DisclaimerEditor
 
 
             ' read
-            Dim AutoItems() As String = CType(x.Deserialize(fs), String())
-
-            ' close
-            fs.Close()
+            Dim AutoItems() As String = Nothing
+            Try
+                AutoItems = CType(x.Deserialize(fs), String())
+            Finally
+                ' close
+                fs.Close()
+            End Try
 
             ' load values in riches
             RadComboBox1.Items.Clear()
@@ -121,9 +125,9 @@ Public Class DisclaimerEditor
                 Next
             End If
             RadComboBox1.SelectedIndex = 0
-            RadComboBox1.SelectedIndex = 0
+            RadComboBox2.SelectedIndex = 0
         Catch ex As Exception
-
+            NLog.LogManager.GetLogger("DisclaimerEditor").Error("Auto-text load error" & ex.ToString)
         End Try
 
     End Sub
@@ -145,11 +149,13 @@ Public Class DisclaimerEditor
 
 
             ' read
-            Dim AutoItems() As String = CType(x.Deserialize(fs), String())
-
-
-            ' close
-            fs.Close()
+            Dim AutoItems() As String = Nothing
+            Try
+                AutoItems = CType(x.Deserialize(fs), String())
+            Finally
+                ' close
+                fs.Close()
+            End Try
 
             ' These items are appended without a clear or a label entry, and they follow the
             ' general list.
@@ -162,7 +168,7 @@ Public Class DisclaimerEditor
                 Next
             End If
         Catch ex As Exception
-
+            NLog.LogManager.GetLogger("DisclaimerEditor").Error("OOF auto-text load error" & ex.ToString)
         End Try
 
     End Sub
