@@ -81,6 +81,7 @@ Public Class OoFGroupsPage
                 data.Add("")
 
                 If gSettings.GlobalSettings IsNot Nothing AndAlso Not String.IsNullOrEmpty(gSettings.GlobalSettings.CustomerID) Then
+                    Try
                     Dim sFile As String = PathHelper.GetGroupsCacheFileName(gSettings.GlobalSettings.CustomerID)
                     Dim customerId As Integer = CInt(gSettings.GlobalSettings.CustomerID.Substring(1))
                     Dim myJSON As JObject = CType(Newtonsoft.Json.JsonConvert.DeserializeObject(FileHelper.GetJsonFromFile(sFile, customerId)), JObject)
@@ -93,6 +94,9 @@ Public Class OoFGroupsPage
                     Next
                     displayNames.Sort()
                     data.AddRange(displayNames)
+                    Catch ex As Exception
+                        Log.Error(ex.Message)
+                    End Try
 
                 End If
 
