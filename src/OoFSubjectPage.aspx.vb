@@ -111,7 +111,7 @@ Public Class OoFSubjectPage
                 Dim oNewSubject As clsSubject = goSubject(e.Item.DataSetIndex)
 
                 For i As Integer = 0 To goSubject.Count - 1
-                    If goSubject.Item(i).Subject = name Then
+                    If goSubject.Item(i).Subject = name.Replace("&nbsp;", "") Then
                         goSubject.RemoveAt(i)
                         Session("EditSubject") = Nothing
                         Exit For
@@ -142,8 +142,8 @@ remove_next:
                 modBase.gSettings.GlobalSettings.DEFSubject_All_Languages.AddRange(goSubject)
                 Save_Settings()
 
-                ' Read in Grid_PreRender to reselect the row at its old position.
-                _selectedIndex = e.Item.DataSetIndex
+                ' Read in Grid_PreRender to reselect the row at its new position at the end of the list.
+                _selectedIndex = goSubject.Count - 1
             End If
 
         End If
@@ -266,7 +266,8 @@ remove_next:
         Try
 
             ' Returns copies, so changes to returned items do not reach the shared entries. Each
-            ' call appends to cboDefaultSubject.Items without clearing it first.
+            ' call refills cboDefaultSubject.Items from scratch.
+            cboDefaultSubject.Items.Clear()
             For i As Integer = 0 To modBase.gSettings.GlobalSettings.DEFSubject_All_Languages.Count - 1
                 If modBase.gSettings.GlobalSettings.DEFSubject_All_Languages(i).Recognition.ToLower = sLanguage Then
                     Dim oItem As New clsSubject
