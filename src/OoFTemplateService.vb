@@ -57,11 +57,11 @@ Public Class OoFTemplateService
         End If
 
         ' The old file is deleted first. When that delete returns False, nothing is created
-        ' and False is returned; the result of the create call is not checked.
+        ' and False is returned; otherwise the result of the create call is returned.
         result = gSettings.cWS.Service_Template_Delete_Single(fName)
 
         If (result = True) Then
-            gSettings.cWS.Service_Template_Create(fName, sHtml)
+            result = gSettings.cWS.Service_Template_Create(fName, sHtml)
         End If
 
         Return result
@@ -131,15 +131,16 @@ Public Class OoFTemplateService
         ' Captures each img src value quoted with ' or ". The lookbehind may span other
         ' attributes of the same tag.
         Dim regExLink As New Regex("(?<=<img.*?src\=[\x27\x22])(?<Url>[^\x27\x22]*)(?=[\x27\x22])", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.Singleline)
+        Dim offset As Integer = 0
         For Each match As Match In regExLink.Matches(body)
             If (match.Success) Then
                 ' Only values starting with "images/" change, e.g. "images/logo.png" becomes
                 ' "/disclaimerimage.aspx?filename=logo.png".
                 Dim newLink As String = Regex.Replace(match.Value, "^images\/", "/disclaimerimage.aspx?filename=", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.Singleline)
                 Try
-                    ' Replaces every occurrence of the matched value in the whole body,
-                    ' including text outside img tags.
-                    body = body.Replace(match.Value, newLink)
+                    ' Replaces only the matched value at its own position in the body.
+                    body = body.Remove(match.Index + offset, match.Length).Insert(match.Index + offset, newLink)
+                    offset += newLink.Length - match.Length
                 Catch ex As Exception
 
                 End Try
