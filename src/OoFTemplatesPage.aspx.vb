@@ -91,8 +91,8 @@ Public Class OoFTemplatesPage
   ''' </summary>
   Private Sub Grid_EditCommand(sender As Object, e As GridCommandEventArgs) Handles Grid.EditCommand
     Dim template = CType(e.Item, GridDataItem).GetDataKeyValue("File")
-    ' The template key is appended to the query string unencoded. Redirect ends the response here.
-    Response.Redirect("~/disclaimereditor.aspx?oofName=" + template)
+    ' The template key is URL-encoded into the query string. Redirect ends the response here.
+    Response.Redirect("~/disclaimereditor.aspx?oofName=" + Server.UrlEncode(CStr(template)))
   End Sub
 
   <SuppressMessage("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")>
