@@ -103,7 +103,7 @@ Public Class OofAction2Page
 
         If ModParam.PreselectMessageToRecipientTooAndDisable Then
             cbDeliverAndRedirect.Checked = True
-            cbDeliverAndRedirect.Enabled = True
+            cbDeliverAndRedirect.Enabled = False
         End If
 
         If ModParam.CheckMessageToRecipientTooAndDisable Then
@@ -259,8 +259,8 @@ Public Class OofAction2Page
         If cbfwdInfoOnly.Checked Then
             cbDeliverAndRedirect.Enabled = False
         Else
-            ' normall the checkbox will be checked enable it again
-            cbDeliverAndRedirect.Enabled = True
+            ' normall the checkbox will be checked enable it again, unless a parameter locks it
+            cbDeliverAndRedirect.Enabled = Not (ModParam.PreselectMessageToRecipientTooAndDisable OrElse ModParam.CheckMessageToRecipientTooAndDisable OrElse ModParam.UnCheckMessageToRecipientTooAndDisable)
         End If
     End Sub
     Private Sub Page_PreInit(ByVal sender As Object, ByVal e As EventArgs) Handles Me.PreInit
@@ -315,6 +315,7 @@ Public Class OofAction2Page
                 Response.Redirect("OofAction.aspx", True)
             End If
         ElseIf sender.Equals(btnCancel) Then
+            modBase.gSettings.userCancelledAction = True
             Response.Redirect("Default.aspx", True)
         End If
     End Sub
@@ -440,6 +441,7 @@ Public Class OofAction2Page
                 Try
                     resArr = modBase.gSettings.cWS.GetGALUsers(maxValues, Searchfor)
                 Catch ex As Exception
+                    Log.Warn("DisplayGALUSers GetGALUsers: " & ex.Message)
                 End Try
             End If
 
@@ -488,6 +490,7 @@ Public Class OofAction2Page
         Catch ex As Exception
             ShowWarning(clr(modBase.gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sSearchDeputyNotPossible) + Environment.NewLine + clr(modBase.gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sContactServiceDesk))
             gvForwardUser.Enabled = True
+            btnSearch.Enabled = True
             Exit Sub
         End Try
     End Sub
@@ -520,6 +523,7 @@ Public Class OofAction2Page
     ''' </summary>
     Protected Sub gvForwardUser_PreRender(sender As Object, e As EventArgs) Handles gvForwardUser.PreRender
         btnAccept.Enabled = False
+        If SearchResult Is Nothing AndAlso Not gvForwardUser.Enabled Then Exit Sub
         gvForwardUser.DataSource = SearchResult
         gvForwardUser.DataBind()
         Dim gdi As GridDataItem
