@@ -153,7 +153,7 @@ Public Class OofAction3Page
             ltrbSendAll.Text = rbSendAll.Checked.ToString
             cbSendOutside.Enabled = False
             rbSendJustKnown.Enabled = False
-            cbSendOutside.Enabled = False
+            rbSendAll.Enabled = False
         End If
 
         ' This block runs after the one above, so if both parameters are set, the unchecked state
@@ -237,7 +237,7 @@ Public Class OofAction3Page
 
         Try
             Dim sNewOofMessage As String = source
-            If sNewOofMessage.LastIndexOf(Environment.NewLine) > -1 Then
+            If sNewOofMessage.LastIndexOf(Environment.NewLine) > 1 Then
                 sNewOofMessage = sNewOofMessage.Substring(0, sNewOofMessage.LastIndexOf(Environment.NewLine) - 2)
             End If
             If Not source.ToLower.Contains("</html>") Then
@@ -447,12 +447,12 @@ Public Class OofAction3Page
                     ts = Split(ModBase.gSettings.Item.TFrom, ":")
                     Dim tH As Integer = CInt(ts(0))
                     Dim tM As Integer = CInt(ts(1))
-                    ModBase.gSettings.Item.From = ModBase.gSettings.Item.From.AddHours(tH).AddMinutes(tM)
+                    ModBase.gSettings.Item.From = ModBase.gSettings.Item.From.Date.AddHours(tH).AddMinutes(tM)
 
                     ts = Split(ModBase.gSettings.Item.TTo, ":")
                     tH = CInt(ts(0))
                     tM = CInt(ts(1))
-                    ModBase.gSettings.Item.To = ModBase.gSettings.Item.To.AddHours(tH).AddMinutes(tM)
+                    ModBase.gSettings.Item.To = ModBase.gSettings.Item.To.Date.AddHours(tH).AddMinutes(tM)
 
 
                 End If
@@ -481,7 +481,7 @@ Public Class OofAction3Page
                 Dim _or As clsOoFReplacement = New clsOoFReplacement
                 If (ModBase.gSettings.GlobalSettings.SetPublic = True) And (info.AppointmentType <> 2) Then
                     If Not ModBase.gSettings.GlobalSettings.PublicFolder = String.Empty Then
-                        Dim _s As String = _or.ReplaceTxTVariable(ModBase.gSettings.mySelected_user, ModBase.gSettings.GlobalSettings.PublicText, True, ModBase.gSettings.GlobalSettings)
+                        Dim _s As String = _or.ReplaceTxTVariable(oUsersInGroup(_user), ModBase.gSettings.GlobalSettings.PublicText, True, ModBase.gSettings.GlobalSettings)
                         Try
                             _resource.DateToPublicFolder2010(info.ExchangeID, info.From, info.To, _s & " [" & info.Notes & "]", info.OutOfOffice, ModBase.gSettings.globalRecurrence, info.UserTimezone)
 
@@ -493,7 +493,7 @@ Public Class OofAction3Page
                 End If
 
                 If ModBase.gSettings.GlobalSettings.SetLocal = True Then
-                    Dim _s As String = _or.ReplaceTxTVariable(ModBase.gSettings.mySelected_user, ModBase.gSettings.GlobalSettings.PublicText, True, ModBase.gSettings.GlobalSettings)
+                    Dim _s As String = _or.ReplaceTxTVariable(oUsersInGroup(_user), ModBase.gSettings.GlobalSettings.PublicText, True, ModBase.gSettings.GlobalSettings)
                     Try
                         _resource.DateToLocalFolder2010("", info.ExchangeID, info.From, info.To, _s & " [" & info.Notes & "]", "", info.OutOfOffice, ModBase.gSettings.globalRecurrence, info.UserTimezone)
                     Catch ex As Exception
@@ -587,12 +587,12 @@ Public Class OofAction3Page
                     ts = Split(ModBase.gSettings.Item.TFrom, ":")
                     Dim tH As Integer = CInt(ts(0))
                     Dim tM As Integer = CInt(ts(1))
-                    ModBase.gSettings.Item.From = ModBase.gSettings.Item.From.AddHours(tH).AddMinutes(tM)
+                    ModBase.gSettings.Item.From = ModBase.gSettings.Item.From.Date.AddHours(tH).AddMinutes(tM)
 
                     ts = Split(ModBase.gSettings.Item.TTo, ":")
                     tH = CInt(ts(0))
                     tM = CInt(ts(1))
-                    ModBase.gSettings.Item.To = ModBase.gSettings.Item.To.AddHours(tH).AddMinutes(tM)
+                    ModBase.gSettings.Item.To = ModBase.gSettings.Item.To.Date.AddHours(tH).AddMinutes(tM)
 
 
                 End If
