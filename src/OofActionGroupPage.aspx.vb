@@ -77,8 +77,8 @@ Public Class OofActionGroupPage
                 pnlMainButtons.Visible = False
                 ' The view behind the warning is rebuilt from the two visibility flags stored in
                 ' Session, not from the current panel state.
-                pnlGlobalAdressList.Visible = CType(Session("bVisible_fwdUserControl"), Boolean)
-                fwdUserControl.Visible = CType(Session("bVisible_pnlGlobalAdressList"), Boolean)
+                pnlGlobalAdressList.Visible = CType(Session("bVisible_pnlGlobalAdressList"), Boolean)
+                fwdUserControl.Visible = CType(Session("bVisible_fwdUserControl"), Boolean)
         End Select
         ' Every mode writes both visibility flags to Session, and btnWarningClick reads them to
         ' restore the view when the warning is closed.
@@ -202,6 +202,7 @@ Public Class OofActionGroupPage
             End If
 
         ElseIf (sender.Equals(btnCancel)) Then
+            gSettings.userCancelledAction = True
             Response.Redirect("Default.aspx", True)
 
         End If
@@ -359,6 +360,7 @@ Public Class OofActionGroupPage
         Catch exp As Exception
             ShowWarning(clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sSearchDeputyNotPossible) & Environment.NewLine & clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sContactServiceDesk))
             gvForwardUser.Enabled = True
+            btnSearch.Enabled = True
         End Try
     End Sub
 
@@ -390,7 +392,7 @@ Public Class OofActionGroupPage
     Protected Sub gvForwardUser_PreRender(sender As Object, e As EventArgs) Handles gvForwardUser.PreRender
         Dim _row As GridDataItem
         btnAccept.Enabled = False
-
+        If SearchResult Is Nothing AndAlso Not gvForwardUser.Enabled Then Exit Sub
         gvForwardUser.DataSource = SearchResult
         gvForwardUser.DataBind()
         For Each _row In gvForwardUser.Items
