@@ -155,6 +155,7 @@ Public Class OofActionOMPage
 
                             Catch ex As Exception
                                 Log.Error("DisplayGrid 1: " & ex.Message)
+                                Continue For
                             End Try
 
                             oTmpTable.Rows.Add(_dispname, _mail)
@@ -188,7 +189,7 @@ Public Class OofActionOMPage
             Log.Debug("DelegateBL xL is nothing!")
         End If
 
-        If gSettings.mySelected_user.delegateBL.Count > 0 Then
+        If gSettings.mySelected_user.delegateBL IsNot Nothing AndAlso gSettings.mySelected_user.delegateBL.Count > 0 Then
             lblInfo.Text = clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.lblmsgOtherMailBox)
         Else
             DisplayEmptyGrid()
@@ -217,6 +218,8 @@ Public Class OofActionOMPage
                         gSettings.cWS.InitSession2010(Mailbox.EmailAddress)
                     Catch ex As Exception
                         Log.Error("ReadDelegates:" & ex.Message)
+                        ShowWarning(ex.Message)
+                        Exit Sub
                     End Try
                 End If
 
@@ -418,7 +421,7 @@ Public Class OofActionOMPage
                                     _CN_Dummy = "cn="
                                 End If
 
-                                If xUser.MemberOf(i).ToLower.IndexOf(_CN_Dummy & filter.ToLower) <> -1 Then
+                                If xUser.MemberOf(i).ToLower = _CN_Dummy & filter.ToLower OrElse xUser.MemberOf(i).ToLower.StartsWith(_CN_Dummy & filter.ToLower & ",") Then
                                     Log.Debug(String.Format("GAL-OpenUser - User {0} found as Member of {1}.", xUser.Login, filter))
                                     bIsMemberOfUserGroup = True
                                     Exit For
@@ -504,6 +507,7 @@ Public Class OofActionOMPage
                 Try
                     _result = gSettings.cWS.GetGALUsers(maxValues, Searchfor)
                 Catch ex As Exception
+                    Log.Error("DisplayGALUSers: " & ex.Message)
 
                 End Try
             End If
@@ -554,6 +558,7 @@ Public Class OofActionOMPage
         Catch ex As Exception
             ShowWarning(clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sSearchDeputyNotPossible) & Environment.NewLine & clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sContactServiceDesk))
             gvGalUser.Enabled = True
+            btnSearch.Enabled = True
         End Try
 
     End Sub
@@ -569,6 +574,7 @@ Public Class OofActionOMPage
     Protected Sub gvGalUser_PreRender(sender As Object, e As EventArgs) Handles gvGalUser.PreRender
 
         btnAccept1.Enabled = False
+        If SearchResult Is Nothing AndAlso Not gvGalUser.Enabled Then Exit Sub
         'Update the data source with new changes
         gvGalUser.DataSource = SearchResult
         gvGalUser.DataBind()
