@@ -151,9 +151,11 @@ Partial Class OofConfigPage
                 chkAutoSyncAd2Contact.Checked = .AutoSyncAd2Contact
                 Dim syncdate As Date
                 ' The last sync date is cut by character position: day from 0–1, month from 3–4,
-                ' year from 6–9, so "dd.MM.yyyy" fits. A shorter or non-numeric string throws and
-                ' ends the fill here.
-                syncdate = DateSerial(CInt(.AD2ContactLastSyncDate.Substring(6, 4)), CInt(.AD2ContactLastSyncDate.Substring(3, 2)), CInt(.AD2ContactLastSyncDate.Substring(0, 2)))
+                ' year from 6–9, so "dd.MM.yyyy" fits. An empty or shorter string is skipped; a
+                ' non-numeric string throws and ends the fill here.
+                If Not String.IsNullOrEmpty(.AD2ContactLastSyncDate) AndAlso .AD2ContactLastSyncDate.Length >= 10 Then
+                    syncdate = DateSerial(CInt(.AD2ContactLastSyncDate.Substring(6, 4)), CInt(.AD2ContactLastSyncDate.Substring(3, 2)), CInt(.AD2ContactLastSyncDate.Substring(0, 2)))
+                End If
                 cbAllowUserFa.Checked = .allowAccessToFAUser
                 cbAllowUserDelegate.Checked = .allowAccessToDelegate
                 cbShowMeButton.Checked = .showMeButton
