@@ -222,6 +222,7 @@ Public Class OofGalPage
       ShowWarning(clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sSearchDeputyNotPossible) &
              Environment.NewLine & clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sContactServiceDesk))
       Me.gvGalUser.Enabled = True
+      btnSearch.Enabled = True
     End Try
   End Sub
 
@@ -237,11 +238,13 @@ Public Class OofGalPage
   End Sub
 
   ''' <summary>
-  ''' The grid is rebound from the session on every request. Accept is enabled only when the stored
+  ''' The grid is rebound from the session on every request, except while the disabled no-data
+  ''' placeholder is shown. Accept is enabled only when the stored
   ''' address is among the current rows.
   ''' </summary>
   Protected Sub gvGalUser_PreRender(sender As Object, e As EventArgs) Handles gvGalUser.PreRender
     btnAccept1.Enabled = False
+    If SearchResult Is Nothing AndAlso Not gvGalUser.Enabled Then Exit Sub
     gvGalUser.DataSource = SearchResult
     gvGalUser.DataBind()
 
