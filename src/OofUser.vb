@@ -1103,12 +1103,13 @@ Public Class OofUser
     End Function
 
     ''' <summary>
-    ''' The hash code belongs to the instance, not to Mail. Two distinct instances with the same
-    ''' Mail can therefore differ in hash-based collections such as Dictionary, HashSet or Distinct.
+    ''' The hash code comes from Mail, with Nothing treated as "" and case ignored, so it agrees
+    ''' with Equals under either Option Compare setting. Hash-based collections such as Dictionary,
+    ''' HashSet or Distinct match two distinct instances with the same Mail.
     ''' List.Contains, IndexOf and Remove go through Equals and do match them.
     ''' </summary>
     Public Overrides Function GetHashCode() As Integer
-        Return MyBase.GetHashCode()
+        Return System.StringComparer.CurrentCultureIgnoreCase.GetHashCode(If(Me._mail, String.Empty))
     End Function
 
     ''' <summary>
