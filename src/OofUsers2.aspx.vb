@@ -144,10 +144,11 @@ Public Class OofUsers2Page
         Dim delkey = item("Usr_id").Text
         delkey = delkey.Replace("&nbsp;", "")
 
-        Dim gShowItem = gSettings.GlobalSettings.UsersTable.FirstOrDefault(Function(v) v.Usr_id.ToLower() = delkey.ToLower())
+        Dim oUsersTable = gSettings.cWS.Service_UsersTable_Read_All()
+        Dim gShowItem = oUsersTable.FirstOrDefault(Function(v) v.Usr_id.ToLower() = delkey.ToLower())
         If Not (gShowItem Is Nothing) Then
-            gSettings.GlobalSettings.UsersTable.Remove(gShowItem)
-            gSettings.cWS.Service_UsersTable_Create(gSettings.GlobalSettings.UsersTable)
+            oUsersTable.Remove(gShowItem)
+            gSettings.cWS.Service_UsersTable_Create(oUsersTable)
 
             Grid.EditIndexes.Clear()
             Grid.MasterTableView.IsItemInserted = False
