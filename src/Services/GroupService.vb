@@ -53,7 +53,7 @@ Public Class GroupService
                     ListTemp(j) = ListTemp(i)
                     ListTemp(i) = IHelper
                     Exit For
-                ElseIf ListTemp(j).Priority > ListTemp(i).Priority Then
+                ElseIf ListTemp(i).Groupname.ToLower <> mySettingsOof.INI_AllUsersGroup.ToLower AndAlso ListTemp(j).Priority > ListTemp(i).Priority Then
                     Dim IHelper As GroupModel = ListTemp(j)
                     ListTemp(j) = ListTemp(i)
                     ListTemp(i) = IHelper
