@@ -24,13 +24,14 @@ Public NotInheritable Class MailService
     Private Shared Function Send(address As String, subject As String, body As String, isBodyHtml As Boolean) As Boolean
         Dim success As Boolean = False
         Try
-            Dim mail As New System.Net.Mail.MailMessage
-            mail.To.Add(address)
-            mail.IsBodyHtml = isBodyHtml
-            mail.Subject = subject
-            mail.Body = body
-            Using smtp As New System.Net.Mail.SmtpClient
-                smtp.Send(mail)
+            Using mail As New System.Net.Mail.MailMessage
+                mail.To.Add(address)
+                mail.IsBodyHtml = isBodyHtml
+                mail.Subject = subject
+                mail.Body = body
+                Using smtp As New System.Net.Mail.SmtpClient
+                    smtp.Send(mail)
+                End Using
             End Using
             Return True
         Catch ex As Exception
