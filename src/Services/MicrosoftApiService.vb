@@ -251,7 +251,7 @@ Public Class MicrosoftApiService
         Dim success As Boolean = False
         If addresses Is Nothing OrElse addresses.Count = 0 Then Return success
         Try
-            Dim mail As New System.Net.Mail.MailMessage
+            Using mail As New System.Net.Mail.MailMessage
             For Each address In addresses
                 mail.To.Add(address)
             Next
@@ -265,6 +265,7 @@ Public Class MicrosoftApiService
                 smtp.Send(mail)
             End Using
             Return True
+            End Using
         Catch ex As Exception
             Log.Error(ex)
         End Try
