@@ -97,6 +97,7 @@ Public Class WebFormHelperService
             iHour = iHour + 1
         End If
 
+        iHour = ((iHour Mod 24) + 24) Mod 24
         Dim time0 = iHour.ToString("00") & ":" & timeM
         ' If no item has this text, the error is ignored and the current selection stays as it
         ' was.
