@@ -164,7 +164,7 @@ Public MustInherit Class UserFromAnyWhereBase
                     End Try
 
                 Next
-                Log.Info("AdUsersList: " & CStr(myReturn.Count - 1))
+                Log.Info("AdUsersList: " & CStr(myReturn.Count))
                 Log.Debug(String.Format("Read usercache done..."))
             Catch ex As Exception
                 Log.Warn(ex, "Failed to read ad users ")
@@ -375,8 +375,8 @@ Public MustInherit Class UserFromAnyWhereBase
 
         ' Candidates come from substring matches, so a candidate must also list the domain
         ' exactly, case-insensitively, in its ";"-separated Domain. For example, "ample.com"
-        ' is a candidate for "example.com" but fails this check. Exit For leaves only the
-        ' inner loop, so if several candidates list the domain, the last one wins.
+        ' is a candidate for "example.com" but fails this check. If several candidates list
+        ' the domain, the first one wins, as in the customers table.
         For Each customer As Customer In allCustomersUsingThisDomain
             If customer.Domain IsNot Nothing Then
                 Dim aDomains() = customer.Domain.Split(CChar(";"))
@@ -387,6 +387,7 @@ Public MustInherit Class UserFromAnyWhereBase
                     End If
                 Next
             End If
+            If cCustomer IsNot Nothing Then Exit For
         Next
         If cCustomer Is Nothing Then
             Dim sDomain As String = domain
@@ -402,6 +403,7 @@ Public MustInherit Class UserFromAnyWhereBase
                         Exit For
                     End If
                 Next
+                If cCustomer IsNot Nothing Then Exit For
             Next
         End If
 
