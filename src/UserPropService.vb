@@ -109,8 +109,8 @@ Public Class UserPropService
         Dim path As String = String.Empty
 
         ' Accepts one uppercase letter followed by digits, and anything else yields an empty
-        ' string. A letter alone, or a number beyond Integer range, makes CInt throw.
-        Dim re = New Regex("^[A-Z]\d*$")
+        ' string. A number beyond Integer range makes CInt throw.
+        Dim re = New Regex("^[A-Z]\d+$")
         If re.IsMatch(customerFolderID) = True Then
 
             Dim iCustomerNo As Integer = CInt(customerFolderID.Substring(1))
