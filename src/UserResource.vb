@@ -214,6 +214,9 @@ Public Class UserResource
   ''' </summary>
   Public Sub ResetOOF()
     Dim oofSettings As OutOfOffice = GetOofSettings(False, gSettings.GlobalSettings)
+    If oofSettings Is Nothing Then
+      Exit Sub
+    End If
     If oofSettings.State = OutOfOfficeState.Enabled Then
       oofSettings.State = OutOfOfficeState.Disabled
       SetOofSettings(oofSettings, gSettings.GlobalSettings)
@@ -528,7 +531,10 @@ Public Class UserResource
         ' Get OurDisplayname from login
         If Not String.IsNullOrEmpty(info.AltRecipient) Then
           oldAltRecipient = info.AltRecipient
-          info.AltRecipient = UserFromAnyWhere.Instance.GetUserBysAmAccountName(gSettings.mySelected_user.AltRecipient).OurDisplayName
+          Dim altUser As OofUser = UserFromAnyWhere.Instance.GetUserBysAmAccountName(gSettings.mySelected_user.AltRecipient)
+          If altUser IsNot Nothing Then
+            info.AltRecipient = altUser.OurDisplayName
+          End If
         End If
         info.DeliverAndRedirect = gSettings.mySelected_user.DeliverAndRedirect
         gSettings.mySelected_user.AltRecipient = info.AltRecipient
@@ -607,13 +613,13 @@ Public Class UserResource
         If CheckHopsCount = True Then
           Log.Info("Check Hops Count")
           Dim dUser As OofUser = UserFromAnyWhere.Instance.GetUserBysAmAccountName(User.AltRecipient)
-          Dim dUserResource As New UserResource(dUser, "")
           If dUser Is Nothing Then
             gSettings.ErrorMessages.Add($"Failed to process user (SetForwardInfo1) {User.AltRecipient}: {"Can't Get user in any way"}")
           End If
           If Not dUser Is Nothing Then
+            Dim dUserResource As New UserResource(dUser, "")
             dUser.OofSettings = dUserResource.GetOofSettings(False, gSettings.GlobalSettings)
-            If dUser.OofSettings.State <> OutOfOfficeState.Disabled Then
+            If dUser.OofSettings IsNot Nothing AndAlso dUser.OofSettings.State <> OutOfOfficeState.Disabled Then
               Dim fRule1 As Rule = dUserResource.cWS.GetForWardRuleAsRule()
               If fRule1 IsNot Nothing Then
                 Log.Info("User: " & User.OurDisplayName & " forward to absent user: " & User.AltRecipient)
@@ -720,7 +726,11 @@ Public Class UserResource
     ' Fills in the deputy address by looking up AltRecipient when only that value is known.
     If DeleteForwardUser = False Then
       If String.IsNullOrEmpty(User.AltRecipientmail) = True Then
-        User.AltRecipientmail = UserFromAnyWhere.Instance.GetUserBysAmAccountName(User.AltRecipient).Mail
+        Dim altUser As OofUser = UserFromAnyWhere.Instance.GetUserBysAmAccountName(User.AltRecipient)
+        If altUser Is Nothing Then
+          Throw New Exception($"Failed to process user (SetForwardInfo) {User.AltRecipient}: {"Can't Get user in any way"}")
+        End If
+        User.AltRecipientmail = altUser.Mail
       End If
     End If
 
@@ -1352,7 +1362,7 @@ Public Class UserResource
       Return g1
     Else
       Dim g2 = clsReplacement.ReplaceTxTVariable(User, source, MessageIsForExternal, cSettings)
-      g2 = MakeReplacementsAfterConvert(myFormat.txt, source, g2, User, CISignSettings)
+      g2 = MakeReplacementsAfterConvert(myFormat.txt, STemplateName, g2, User, CISignSettings)
       Return g2
     End If
   End Function
@@ -1379,7 +1389,9 @@ Public Class UserResource
       Dim r2c1 = filename.Substring(filename.Length - 2, 2)
       g = Replace(g, "@@r2cOfFile ", r2c1)
       g = Replace(g, "@@r2cOfFile", r2c1)
-    Catch
+    Catch ex As Exception
+      Log.Debug("ERROR r2c EX: " & ex.ToString)
+      g = Replace(g, "@@r2cOfFile", "")
     End Try
 
     ' left to
@@ -1481,12 +1493,14 @@ Public Class UserResource
       ' right to 
       Try
         ' These are the last two characters of the file name; with "AB_Sales-DE" that is "DE". A
-        ' name shorter than two characters leaves the placeholder in place. The form with a
+        ' name shorter than two characters removes the placeholder. The form with a
         ' trailing space is replaced first, so the space after the placeholder goes with it.
         Dim r2c1 = filename.Substring(filename.Length - 2, 2)
         g = Replace(g, "@@r2cOfFile ", r2c1)
         g = Replace(g, "@@r2cOfFile", r2c1)
-      Catch
+      Catch ex As Exception
+        Log.Debug("ERROR r2c EX: " & ex.ToString)
+        g = Replace(g, "@@r2cOfFile", "")
       End Try
 
       ' left to
@@ -1979,8 +1993,8 @@ Public Class UserResource
   End Sub
 
   ''' <summary>
-  ''' MasterKey, when set, replaces ExchangeID as the searched value. Only top-level public folders
-  ''' are searched, unlike the create path, which also walks the tree. Delete errors are logged per
+  ''' MasterKey, when set, replaces ExchangeID as the searched value. Top-level public folders are
+  ''' searched first and then, like the create path, the whole tree. Delete errors are logged per
   ''' item.
   ''' </summary>
   Public Sub DateKillInPublicFolder2010(info As UserPropertiesInfo)
@@ -2011,6 +2025,21 @@ Public Class UserResource
         Exit For
       End If
     Next
+
+    If folderFound = False Then
+      Dim folderPub = cWS.myServiceService.GetFolder(StandardFolder.PublicFoldersRoot)
+      If folderTable.Count = 0 Then
+        SearchPublicFolder(folderPub.FolderId)
+      End If
+      For Each key As String In folderTable.Keys
+        Dim folder As Folder = CType(folderTable(key), Folder)
+        If (folder.DisplayName.ToLower() = gSettings.GlobalSettings.PublicFolder.ToLower()) Then
+          publicFolder = folder
+          folderFound = True
+          Exit For
+        End If
+      Next
+    End If
 
     If folderFound = False Then
       Log.Error("- DateKillInPublicFolder2010 - Public Folder 2010 not found")
