@@ -427,8 +427,9 @@ Public Class WebRequestPage
 
 			Return GetService.UploadFile(WebCode, CustomerID, Password, sDocument, blobDocument)
 		Catch ex As Exception
+			Log.Error("ERROR Uploadfile [" & sDocument & "]:" & ex.ToString)
 		End Try
-		' Any failure, including a missing file, returns False with nothing logged.
+		' Any failure, including a missing file, is logged and returns False.
 		Return False
 	End Function
 
