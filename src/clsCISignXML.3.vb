@@ -1505,7 +1505,7 @@ Public Shared Function XMLReaderCISignReader(ByVal myXmlReader As XmlReader) As 
                                                     Try
                                                         newINI.INI_Version4_strSignatureName(arrPosition - 1) = Convert.ToString(myValue)
                                                     Catch ex As Exception
-                                                        newINI.INI_Version4_strSignatureName(arrPosition - 1) = ""
+                                                        If newINI.INI_Version4_strSignatureName IsNot Nothing AndAlso arrPosition >= 1 AndAlso arrPosition <= newINI.INI_Version4_strSignatureName.Length Then newINI.INI_Version4_strSignatureName(arrPosition - 1) = ""
                                                     End Try
 
                                                 ElseIf myName.ToLower().StartsWith("SignatureRFName".ToLower()) Then
@@ -1516,7 +1516,7 @@ Public Shared Function XMLReaderCISignReader(ByVal myXmlReader As XmlReader) As 
                                                     Try
                                                         newINI.INI_Version4_strSignatureRFName(arrPosition - 1) = Convert.ToString(myValue)
                                                     Catch ex As Exception
-                                                        newINI.INI_Version4_strSignatureRFName(arrPosition - 1) = ""
+                                                        If newINI.INI_Version4_strSignatureRFName IsNot Nothing AndAlso arrPosition >= 1 AndAlso arrPosition <= newINI.INI_Version4_strSignatureRFName.Length Then newINI.INI_Version4_strSignatureRFName(arrPosition - 1) = ""
                                                     End Try
 
 
