@@ -214,7 +214,7 @@ Public Class clsCheckAppointment
                 Catch ex1 As Exception
                     Try
                         Log.Warn("Warning CheckIf_Appointment_IsInTime Handle 2 Ex with TIMEZONEINFO.LOCAL" & dTZi.Id & " --- " & info.To.ToString & " --- " & TimeZoneInfo.Local.Id)
-                        tUTC = TimeZoneInfo.ConvertTimeToUtc(info.To.AddHours(23).AddMinutes(59).AddSeconds(59), TimeZoneInfo.Local)
+                        tUTC = TimeZoneInfo.ConvertTimeToUtc(info.To, TimeZoneInfo.Local)
                     Catch ex2 As Exception
                         Log.Error("ERROR CheckIf_Appointment_IsInTime 2: EX: " & ex1.Message)
                     End Try
@@ -315,21 +315,19 @@ Public Class clsCheckAppointment
 
                 Try
                     ' In the server-zone case the TTo-adjusted value is converted. Otherwise
-                    ' info.To is converted or passed through according to its Kind.
+                    ' the TTo-adjusted value is converted or passed through according to its Kind.
                     If dTZi.Id = TimeZoneInfo.Local.Id Then
                         tUTC = TimeZoneInfo.ConvertTimeToUtc(tUTC, TimeZoneInfo.Local)
                     Else
                         If info.To.Kind = DateTimeKind.Unspecified Then
-                            tUTC = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(info.To, dTZi.Id, TimeZoneInfo.Utc.Id)
-                        Else
-                            tUTC = info.To
+                            tUTC = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(tUTC, dTZi.Id, TimeZoneInfo.Utc.Id)
                         End If
                     End If
 
                 Catch ex1 As Exception
                     Try
                         Log.Warn("Warning CheckIf_Appointment_IsInTime Handle 2 Ex with TIMEZONEINFO.LOCAL  " & dTZi.Id & " --- " & info.To.ToString & " --- " & TimeZoneInfo.Local.Id)
-                        tUTC = TimeZoneInfo.ConvertTimeToUtc(info.To, TimeZoneInfo.Local)
+                        tUTC = TimeZoneInfo.ConvertTimeToUtc(tUTC, TimeZoneInfo.Local)
                     Catch ex2 As Exception
                         Log.Error("ERROR CheckIf_Appointment_IsInTime 2: EX: " & ex1.Message)
                     End Try
@@ -376,16 +374,16 @@ Public Class clsCheckAppointment
                     If dTZi.Id = TimeZoneInfo.Local.Id Then
                         tUTC = TimeZoneInfo.ConvertTimeToUtc(info.ScheduleControlTo, TimeZoneInfo.Local)
                     Else
-                        ' ScheduleControlTo is read as user-zone time, and TTo is then added to
-                        ' the UTC result as an offset.
+                        ' ScheduleControlTo is read as user-zone time, and TTo is added to it
+                        ' before it is converted.
                         tUTC = TimeZoneInfo.ConvertTimeToUtc(info.ScheduleControlTo, dTZi)
                     End If
                     If Not String.IsNullOrEmpty(info.TTo) Then
                         splitme = Split(info.TTo, ":")
                         Dim hour As Integer = splitme(0)
                         Dim minute As Integer = splitme(1)
-                        tUTC = tUTC.AddHours(hour)
-                        tUTC = tUTC.AddMinutes(minute)
+                        Dim localTo As DateTime = info.ScheduleControlTo.AddHours(hour).AddMinutes(minute)
+                        tUTC = If(dTZi.Id = TimeZoneInfo.Local.Id, TimeZoneInfo.ConvertTimeToUtc(localTo, TimeZoneInfo.Local), TimeZoneInfo.ConvertTimeToUtc(localTo, dTZi))
                         Log.Debug($"CheckIf_Appointment_EndTime_IsInTime - TimeRightNow {dateToCheck} Info.TO {tUTC}. ")
                     End If
 
