@@ -97,6 +97,7 @@ Public Class clsEwsSettings
         ' With DTD processing prohibited, a file that contains a DTD makes Read throw
         ' XmlException. Nothing here catches it, so it reaches the caller.
         Dim reader As XmlReader = New XmlTextReader(iniFile) With {.DtdProcessing = DtdProcessing.Prohibit}
+        Try
         ' Parse the file and display each of the nodes.
         Do While (reader.Read())
             Select Case reader.NodeType
@@ -182,9 +183,11 @@ Public Class clsEwsSettings
             End Select
         Loop
 
+        Finally
         ' Lesezugriff auf die XML-Datei beenden
         reader.Close()
         reader = Nothing
+        End Try
 
         Return config
     End Function
