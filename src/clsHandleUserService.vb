@@ -39,16 +39,16 @@ Public Class clsHandleUserService
 
             user.OofSettings.State = OutOfOfficeState.Disabled
             Try
-                ' Drops LF, then turns each CR into Environment.NewLine. "a\r\nb" stays "a\r\nb",
-                ' but a bare "a\nb" becomes "ab". A Nothing message throws, is logged, and left
+                ' Turns CRLF, bare LF and bare CR each into Environment.NewLine. "a\r\nb" stays "a\r\nb",
+                ' and a bare "a\nb" becomes "a\r\nb". A Nothing message throws, is logged, and left
                 ' unchanged.
-                user.OofSettings.ExternalReply.Message = user.OofSettings.ExternalReply.Message.Replace(vbLf, "")
+                user.OofSettings.ExternalReply.Message = user.OofSettings.ExternalReply.Message.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr)
                 user.OofSettings.ExternalReply.Message = user.OofSettings.ExternalReply.Message.Replace(vbCr, Environment.NewLine)
             Catch ex As Exception
                 Log.Error(String.Format("External-Reply NOTHING"))
             End Try
             Try
-                user.OofSettings.InternalReply.Message = user.OofSettings.InternalReply.Message.Replace(vbLf, "")
+                user.OofSettings.InternalReply.Message = user.OofSettings.InternalReply.Message.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr)
                 user.OofSettings.InternalReply.Message = user.OofSettings.InternalReply.Message.Replace(vbCr, Environment.NewLine)
             Catch ex As Exception
                 Log.Error(String.Format("Internal-Reply NOTHING"))
