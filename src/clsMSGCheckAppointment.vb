@@ -91,13 +91,18 @@ Public Class clsMSGCheckAppointment
                     'Jetzt müssen wir täglich Prüfen ob der Termin abgelaufen ist. wenn ja dann reset
                     If Not String.IsNullOrEmpty(info.TTo) Then
                         ' TTo must be "H:mm"; a missing minutes part or non-numeric text throws
-                        ' and returns False. The hours and minutes are added to the already
-                        ' converted UTC value, e.g. "17:30" moves 14 Aug 00:00 local to that
-                        ' instant plus 17h30.
+                        ' and returns False. The hours and minutes are added to the local
+                        ' value before it is converted to UTC, e.g. "17:30" moves 14 Aug 00:00
+                        ' local to 14 Aug 17:30 local.
                         Dim xx() As String = Split(info.TTo, ":")
                         Dim hour As Integer = CInt(xx(0))
                         Dim minutes As Integer = CInt(xx(1))
-                        tInfoTo = tInfoTo.AddHours(hour).AddMinutes(minutes)
+                        Dim localTo As DateTime = info.ScheduleControlTo.AddHours(hour).AddMinutes(minutes)
+                        If tz.Id = TimeZoneInfo.Local.Id Then
+                            tInfoTo = System.TimeZoneInfo.ConvertTimeToUtc(localTo, TimeZoneInfo.Local)
+                        Else
+                            tInfoTo = System.TimeZoneInfo.ConvertTimeToUtc(localTo, tz)
+                        End If
                         Log.Debug(String.Format("CheckIf_Appointment_EndTime_IsInTime - TimeRightNow {0} Info.TO {1}. ", dateToCheck, tInfoTo))
                     End If
                 Catch ex As Exception
