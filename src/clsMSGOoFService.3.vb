@@ -33,8 +33,8 @@ Partial Public Class clsMSGOoFService
             End If
 
             Try
-                ' With fewer than two characters in fitem this throws, and the placeholder is left
-                ' in g unchanged.
+                ' With fewer than two characters in fitem this throws, and the placeholder is
+                ' removed from g.
                 Dim my2c As String = fitem.Substring(fitem.Length - 2, 2)
                 ' The variant with a trailing space is replaced first so that the placeholder's
                 ' following space goes too. In the other order the space would stay. For
@@ -42,7 +42,8 @@ Partial Public Class clsMSGOoFService
                 g = Replace(g, "@@r2cOfFile ", my2c)
                 g = Replace(g, "@@r2cOfFile", my2c)
             Catch ex As Exception
-
+                Log.Debug("ERROR r2c EX: " & ex.ToString)
+                g = Replace(g, "@@r2cOfFile", "")
             End Try
             Try
                 Dim l2c As String = fitem.Substring(0, 2)
