@@ -38,7 +38,7 @@ Partial Public Class clsMSGOoFService
         LogMe(NLog.LogLevel.Debug, "HandleTempDates (DoWork)")
 
         ' With an empty current list, every stored temporary user is reset except those in the
-        ' error list.
+        ' error list, and none is reset with SetOnly.
         If strTempListe.Count = 0 Then
             LogMe(NLog.LogLevel.Debug, "Templiste Count = 0 (DoWork)")
 
@@ -58,6 +58,14 @@ Partial Public Class clsMSGOoFService
                     ' loop at the end re-adds them, so they are evaluated again next run.
                     If bFoundinErrorList Then
                         LogMe(NLog.LogLevel.Error, $"User is in ERRORList while something happens at Exchange: {DBTempBevoreAction(i)} - no TEMP-State will be changed")
+                        Continue For
+                    End If
+
+                    If CustomerSettings.SetOnly Then
+                        LogMe(NLog.LogLevel.Debug, $"User {DBTempBevoreAction(i)} skipped while SETONLY in ToofUsers: ")
+                        If Not strTempListe.Contains(DBTempBevoreAction(i)) Then
+                            strTempListe.Add(DBTempBevoreAction(i))
+                        End If
                         Continue For
                     End If
 
@@ -83,9 +91,12 @@ Partial Public Class clsMSGOoFService
 
                         End If
                     Catch ex As Exception
-                        ' A failed reset is logged only at Debug level. The user is not re-added,
-                        ' so they drop out of the stored list and are not retried.
-                        LogMe(NLog.LogLevel.Debug, $"ERROR in TEMP-APPOINTMENT: {ex.ToString}")
+                        ' A failed reset is logged as an error. The user is re-added,
+                        ' so they stay in the stored list and are retried next run.
+                        LogMe(NLog.LogLevel.Error, $"ERROR in TEMP-APPOINTMENT: {ex.ToString}")
+                        If Not strTempListe.Contains(DBTempBevoreAction(i)) Then
+                            strTempListe.Add(DBTempBevoreAction(i))
+                        End If
                     End Try
                 Next
             Else
@@ -158,7 +169,10 @@ Partial Public Class clsMSGOoFService
                                 End If
                             End If
                         Catch ex As Exception
-                            LogMe(NLog.LogLevel.Debug, $"ERROR in TEMP-APPOINTMENT: {ex.ToString}")
+                            LogMe(NLog.LogLevel.Error, $"ERROR in TEMP-APPOINTMENT: {ex.ToString}")
+                            If Not strTempListe.Contains(DBTempBevoreAction(ii)) Then
+                                strTempListe.Add(DBTempBevoreAction(ii))
+                            End If
                         End Try
                     End If
                 End If
@@ -183,6 +197,14 @@ Partial Public Class clsMSGOoFService
     ''' user created are left alone. The mailbox is addressed by ObjectSid.
     ''' </summary>
     Public Async Sub ResetForwardInfo(user As OofUser)
+        Try
+            Await ResetCIRulesAsync(user)
+        Catch ex As Exception
+            Log.Error($"ResetForwardInfo ERROR: {ex.ToString}")
+        End Try
+    End Sub
+
+    Private Async Function ResetCIRulesAsync(user As OofUser) As System.Threading.Tasks.Task
         ' remove all CI Rules for CURRENT user
         Dim lrules As IMailFolderMessageRulesCollectionPage 'Microsoft.Graph
         lrules = Await _mssService.Users(user.ObjectSid).MailFolders.Inbox.MessageRules.Request.Filter("displayName eq 'CI-Out-of-Office Manager'").GetAsync()
@@ -195,7 +217,7 @@ Partial Public Class clsMSGOoFService
             response = DeleteMessageRule(user.ObjectSid, rule.Id).Result
         Next
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Chooses one of three paths. With fwdInfoOnly or an empty user.AltRecipient, only existing CI
@@ -292,7 +314,7 @@ Partial Public Class clsMSGOoFService
                             Try
                                 Log.Debug($"SetForwardInfo-Reset 4c")
                                 If Not ignoreWhileLocked Then
-                                    ResetForwardInfo(user)
+                                    Await ResetCIRulesAsync(user)
                                 Else
                                     Log.Debug($"SetForwardInfo-Reset: Skip ResetForwardInfo, ignoreWhileLocked is TRUE")
                                 End If
