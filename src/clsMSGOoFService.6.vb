@@ -143,10 +143,11 @@ Partial Public Class clsMSGOoFService
 
     Public Async Function Service_CUS_Delete(ByVal userIdServiceMailbox As String, ByVal CUSName As String) As Task(Of Boolean)
         Try
-            ' The filter matches any contact whose FileAs begins with the given text. Single
+            ' The filter matches any contact whose FileAs begins with the list prefix followed
+            ' by the given text. Single
             ' quotes are doubled so the name stays one OData string literal: O'Neil becomes
             ' 'O''Neil'.
-            Dim oContacts As IUserContactsCollectionPage = Await _mssService.Users(userIdServiceMailbox).Contacts.Request().Filter("startswith(fileAs, '" & Replace(CUSName, "'", "''") & "')").GetAsync()
+            Dim oContacts As IUserContactsCollectionPage = Await _mssService.Users(userIdServiceMailbox).Contacts.Request().Filter("startswith(fileAs, '_ci-oof-cus_" & Replace(CUSName, "'", "''") & "')").GetAsync()
             Dim sContactId = String.Empty
             For Each oContact As Microsoft.Graph.Contact In oContacts
                 Console.WriteLine(oContact.Id)
@@ -172,8 +173,13 @@ Partial Public Class clsMSGOoFService
         Try
             Dim oContRequest As IUserContactsCollectionRequest = _mssService.Users(userIdServiceMailbox).Contacts.Request().Filter("startswith(fileAs, '_ci-oof-cus_')")
             Dim oContacts As IUserContactsCollectionPage = oContRequest.GetAsync().Result
+            Dim lstContacts As New List(Of Microsoft.Graph.Contact)(oContacts)
+            While oContacts.NextPageRequest IsNot Nothing
+                oContacts = oContacts.NextPageRequest.GetAsync().Result
+                lstContacts.AddRange(oContacts)
+            End While
             Dim sContactId = String.Empty
-            For Each oContact As Microsoft.Graph.Contact In oContacts
+            For Each oContact As Microsoft.Graph.Contact In lstContacts
                 Console.WriteLine(oContact.Id)
                 sContactId = oContact.Id
                 Try
