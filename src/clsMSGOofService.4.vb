@@ -37,14 +37,15 @@ Partial Public Class clsMSGOoFService
                 }
 
             calendarMOVEDBYCI = Await _mssService.Users(userIdServiceMailbox).Calendars.Request().AddAsync(calendarMOVEDBYCI)
+            sMovedByCICalendarID = calendarMOVEDBYCI.Id
+            hasCalendarMOVEDBYCI = Not String.IsNullOrEmpty(sMovedByCICalendarID)
 
         Else
 
             hasCalendarMOVEDBYCI = True
 
         End If
-        ' Entries are moved only when the lookup found the calendar. On the run that creates it,
-        ' nothing is moved.
+        ' Entries are moved only when the calendar was found or created with an id.
         If hasCalendarMOVEDBYCI Then
 
 
@@ -249,7 +250,7 @@ Partial Public Class clsMSGOoFService
                 Dim sTemplate As String = String.Empty
                 Dim TemplateFound As Boolean = False
                 For ii = 0 To CustomerSettings.Templates.Count - 1
-                    If gSettings.GlobalSettings.Templates(ii).ToLower = sTemplateName.ToLower Then
+                    If CustomerSettings.Templates(ii).ToLower = sTemplateName.ToLower Then
                         TemplateFound = True
                         sTemplate = GetTemplate(userIdServiceMailbox, sTemplateName, CustomerSettings)
                         Log.Debug($"Template-loaded: {sTemplateName}")
