@@ -78,7 +78,7 @@ Partial Public Class clsMSGOoFService
             Dim TenantID As String = customer.MicrosoftTenantId
             If String.IsNullOrEmpty(TenantID) Then
                 Log.Debug($"RunOOFService - TenantID of customer {customer.Id} is empty.")
-                SendMail.sWebService("OOF-Service", $"RunOOFService - TenantID of customer {customer.Id} is empty.", "Error", "")
+                SendMail.sWebService("OOF-Service", $"RunOOFService - TenantID of customer {customer.Id} is empty.", "", "Error", "")
                 Return False
             End If
 
@@ -102,7 +102,7 @@ Partial Public Class clsMSGOoFService
             End Try
             If CustomerSettings Is Nothing Then
                 Log.Debug($"RunOOFService - CustomerSettings is nothing")
-                SendMail.sWebService("OOF-Service", "RunOOFService - CustomerSettings is nothing", "Error", "")
+                SendMail.sWebService("OOF-Service", "RunOOFService - CustomerSettings is nothing", "", "Error", "")
                 Return False
             End If
 
@@ -144,7 +144,7 @@ Partial Public Class clsMSGOoFService
 
             If AzureAppointments Is Nothing Then
                 Log.Debug($"RunOOFService - AzureAppointments Is nothing")
-                SendMail.sWebService("OOF-Service", "AzureAppointments Is nothing", "Error", "")
+                SendMail.sWebService("OOF-Service", "AzureAppointments Is nothing", "", "Error", "")
                 Return False
             End If
 
@@ -165,7 +165,7 @@ Partial Public Class clsMSGOoFService
             ' MailboxSettings is added so each user's automatic-reply settings come back with
             ' the user.
             Dim strUserSelectvalues = Me._selectValuesUser & ",MailboxSettings"
-            Dim lExtensionSelectedValues = GetCustomerExtensionsSelected(1)
+            Dim lExtensionSelectedValues = GetCustomerExtensionsSelected(customerNumber)
             Dim sExtensionSelectedValues As String = ""
 
             ' Joins the names with commas, e.g. {"a","b"} gives "a,b". An empty list gives "".
@@ -206,8 +206,8 @@ Partial Public Class clsMSGOoFService
             End If
 
             ' The outer loop repeats until Usersprocessed equals UsersBaseList.Count, so users
-            ' added to UsersList while processing are also handled. Once any user has been
-            ' taken, bUserProcessComplete stays False, so the exit then depends only on that
+            ' added to UsersList while processing are also handled. After each pass
+            ' bUserProcessComplete is set back to True, so the exit then depends only on that
             ' count. With no users, both counts are 0 and one pass ends it.
             bUserProcessComplete = True
             Do
@@ -222,6 +222,7 @@ Partial Public Class clsMSGOoFService
                     ProcessUser(strUserSelectvalues, sExtensionSelectedValues, CurrentUser, ciSettings, Appointments, "0-" & (Usersprocessed + 1).ToString("00000"), sServiceUser, CustomerSettings)
                     Usersprocessed += 1
                 End While
+                bUserProcessComplete = True
             Loop While bUserProcessComplete = False OrElse Usersprocessed <> UsersBaseList.Count
 
             Delay(1)
@@ -454,7 +455,7 @@ Partial Public Class clsMSGOoFService
                         Continue For
                     End If
                     If locEvent.Type = EventType.Occurrence Then
-                        Dim printOccurrence = SeriesMasterAppointments.Find(Function(x) x.Id = locEvent.Id)
+                        Dim printOccurrence = SeriesMasterAppointments.Find(Function(x) x.Id = locEvent.SeriesMasterId)
                         locEvent = printOccurrence
                         Dim ui_occurrence = EventToUserproperties(printOccurrence)
                         Dim dTimeFrom As Date = DateSerial(ui_occurrence.Switchfrom.Year, ui_occurrence.Switchfrom.Month, ui_occurrence.Switchfrom.Day).AddHours(ui_occurrence.Switchfrom.Hour).AddMinutes(ui_occurrence.Switchfrom.Minute)
