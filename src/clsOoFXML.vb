@@ -27,6 +27,8 @@ Public Class clsOoFXML
         ' rather than from the settings argument, so those globals must be current before saving.
         Dim RetValue As Boolean
 
+        Dim writer As XmlTextWriter = Nothing
+
         ' Any failure is rethrown as a new Exception carrying only the original message text.
         Try
             ' UnicodeEncoding writes UTF-16 with a byte order mark, and WriteStartDocument
@@ -34,7 +36,7 @@ Public Class clsOoFXML
             ' without naming an encoding.
             Dim unicode As New UnicodeEncoding()
 
-            Dim writer As New XmlTextWriter(IniFile, unicode)
+            writer = New XmlTextWriter(IniFile, unicode)
 
             writer.Formatting = Formatting.Indented
             writer.Indentation = 4
@@ -297,6 +299,8 @@ Public Class clsOoFXML
             RetValue = True
         Catch e As Exception
             Throw New Exception(e.Message)
+        Finally
+            If writer IsNot Nothing Then writer.Close()
         End Try
 
         Return RetValue
@@ -325,6 +329,7 @@ Public Class clsOoFXML
         Dim Decrypter As New CryptEncrypt
         'Create an XML reader for this file.
         Dim reader As XmlReader = New XmlTextReader(IniFile) With {.DtdProcessing = DtdProcessing.Ignore, .XmlResolver = Nothing}
+        Try
 
         ' The file is read as a forward-only stream, so options may appear in any order. Only
         ' DefineLanguage entries depend on order: they are appended in the order they appear in
@@ -934,7 +939,7 @@ Public Class clsOoFXML
                                 Case Else
                                     ' The root element has no attributes, so only an attributed
                                     ' element other than "Option" reaches this branch.
-                                    MsgBox("XML Undefined")
+                                    Log.Error("XML Undefined: " & reader.Name)
                             End Select
                         End While
                     End If
@@ -947,9 +952,11 @@ Public Class clsOoFXML
             End Select
         Loop
 
-        ' Releases the file handle once the whole document has been read.
-        reader.Close()
-        reader = Nothing
+        ' Releases the file handle once reading ends, whether or not it succeeded.
+        Finally
+            reader.Close()
+            reader = Nothing
+        End Try
 
         Return settings
     End Function
