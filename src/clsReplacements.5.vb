@@ -584,19 +584,22 @@ Partial Public Class clsReplacements
                         If tempUserarray(g2) Is Nothing Then tempUserarray(g2) = String.Empty
                     Next
                     If String.IsNullOrEmpty(tempUserarray(2)) Then myReplaced = myReplaced.Replace("@@xData" & f.ToString() & "x2 ", tempUserarray(2))
-                    myReplaced = ReplaceInTXT(myReplaced, "##xData" & f.ToString() & "x2")
+                    If String.IsNullOrEmpty(tempUserarray(2)) Then myReplaced = ReplaceInTXT(myReplaced, "##xData" & f.ToString() & "x2")
                     If Not myReplaced Is Nothing Then myReplaced = ReplaceHashNumber(myReplaced, "xData" & f.ToString() & "x2", mySettings)
                     myReplaced = myReplaced.Replace("@@xData" & f.ToString() & "x2", tempUserarray(2))
+                    myReplaced = myReplaced.Replace("##xData" & f.ToString() & "x2", tempUserarray(2))
 
                     If String.IsNullOrEmpty(tempUserarray(1)) Then myReplaced = myReplaced.Replace("@@xData" & f.ToString() & "x1 ", tempUserarray(1))
-                    myReplaced = ReplaceInTXT(myReplaced, "##xData" & f.ToString() & "x1")
+                    If String.IsNullOrEmpty(tempUserarray(1)) Then myReplaced = ReplaceInTXT(myReplaced, "##xData" & f.ToString() & "x1")
                     If Not myReplaced Is Nothing Then myReplaced = ReplaceHashNumber(myReplaced, "xData" & f.ToString() & "x1", mySettings)
                     myReplaced = myReplaced.Replace("@@xData" & f.ToString() & "x1", tempUserarray(1))
+                    myReplaced = myReplaced.Replace("##xData" & f.ToString() & "x1", tempUserarray(1))
 
                     If String.IsNullOrEmpty(tempUserarray(0)) Then myReplaced = myReplaced.Replace("@@xData" & f.ToString() & "x0 ", tempUserarray(0))
-                    myReplaced = ReplaceInTXT(myReplaced, "##xData" & f.ToString() & "x0")
+                    If String.IsNullOrEmpty(tempUserarray(0)) Then myReplaced = ReplaceInTXT(myReplaced, "##xData" & f.ToString() & "x0")
                     If Not myReplaced Is Nothing Then myReplaced = ReplaceHashNumber(myReplaced, "xData" & f.ToString() & "x0", mySettings)
                     myReplaced = myReplaced.Replace("@@xData" & f.ToString() & "x0", tempUserarray(0))
+                    myReplaced = myReplaced.Replace("##xData" & f.ToString() & "x0", tempUserarray(0))
             End Select
             ' These run for every f. The "##", "#1" and "#2" forms all receive the whole entry.
             myReplaced = myReplaced.Replace("@@xData" & f.ToString(), cUser.xData(f))
@@ -648,6 +651,8 @@ Partial Public Class clsReplacements
                     Else
                         int_str2 = InStr(int_str1, str_Source, vbCrLf)
                     End If
+                    ' No line break after the match: the removed line runs to the end of the text.
+                    If int_str2 = 0 Then int_str2 = Len(str_Source) + 1
                     Dim str_tmp As String = str_Source
                     str_Source = Microsoft.VisualBasic.Left(str_tmp, int_str1)
                     ' Reversing turns CR LF into LF CR. The hit is the distance back from the
