@@ -53,6 +53,8 @@ Partial Public Class clsReplacements
       ' Each pass handles only the first occurrence of "#1" plus the variable, then of "#2" plus
       ' the variable.
       For I3 = 1 To 2 '2 tries
+        nCount = 0
+        beginPos = 0
 
         Dim cSerchSTR As String = "#" & I3.ToString() & str_Var
 
@@ -125,6 +127,8 @@ Partial Public Class clsReplacements
 
       Dim nCount As Integer = 0
       For I3 = 1 To 2 '2 tries
+        nCount = 0
+        beginPos = 0
 
         Dim cSerchSTR As String = "#" & I3.ToString() & str_Var
 
@@ -271,8 +275,8 @@ Partial Public Class clsReplacements
           Return str_Source
         End If
 
-        nPosbr = InStr(nPos, str_Source, "<br>", CompareMethod.Binary)
-        nPosHR = InStr(nPos, str_Source, "<hr>", CompareMethod.Binary)
+        nPosbr = InStr(Math.Max(nPos, 1), str_Source, "<br>", CompareMethod.Binary)
+        nPosHR = InStr(Math.Max(nPos, 1), str_Source, "<hr>", CompareMethod.Binary)
         If nPosHR > 0 AndAlso nPosHR < nPosbr Then
           nPosbr = nPosHR
           ' The -4 cancels the +4 below, so a following <hr> is kept while a following <br> is
@@ -290,13 +294,15 @@ Partial Public Class clsReplacements
         End If
 
         If Not bCommented Then
-          nPosTD = InStr(nPos, str_Source, "</td>", CompareMethod.Binary)
+          nPosTD = InStr(Math.Max(nPos, 1), str_Source, "</td>", CompareMethod.Binary)
           If nPosTD > 0 AndAlso nPosTD < nPosbr Then
             ' A closer </td> ends the line here and is kept.
             nPosbr = nPosTD
             nPosbr = nPosbr
           End If
         End If
+        ' No break after the variable: the line ends with the variable, the text after it stays.
+        If nPosbr = 0 Then nPosbr = nPos + str_Var.Length + 1
         strStart = str_Source
         str_Source = Left(strStart, nPos)
         strSE = StrReverse(str_Source)
@@ -367,6 +373,7 @@ Partial Public Class clsReplacements
         If InStr(str_Source, str_Var) <= 0 Then Exit Do
 
         nPos = InStr(str_Source, str_Var) - 1
+        Dim nAfterVar As Integer = nPos + str_Var.Length + 1
 
         nPosbr = InStr(nPos, str_Source, breakvar)
         nPosHL = InStr(nPos, str_Source, "\cell")
@@ -385,14 +392,14 @@ Partial Public Class clsReplacements
         If nPosL = 0 Then
           ' The 5 characters skipped match the length of both "\line" and "\cell", so the
           ' following break is dropped.
-          strSL = Mid(strStart, nPosbr + breakvar.Length)
+          strSL = If(nPosbr > 0, Mid(strStart, nPosbr + breakvar.Length), Mid(strStart, nAfterVar))
           str_Source = str_Source & strSL
         Else
           ' The -4 also removes the preceding "\line" while the following one is kept. For
           ' example, "A\line T X\line B" becomes "A\line B".
           nPos = nPos - nPosL - 4
           strSL = Left(strStart, nPos)
-          strSL = strSL & Mid(strStart, nPosbr)
+          strSL = strSL & If(nPosbr > 0, Mid(strStart, nPosbr), Mid(strStart, nAfterVar))
           str_Source = strSL
         End If
 
@@ -446,6 +453,7 @@ Partial Public Class clsReplacements
           mySearchSplit(StringSearchIDX) = mySearchSplit(StringSearchIDX).Replace("[semicolon]", ";").Replace("[semikolon]", ";").Replace("[space]", " ")
           IsSearchedValue = DidValueHaveSearchValue(mySplitStr(0), mySearchSplit(StringSearchIDX), cUser)
           If Debugmode Then Log.Debug("AutoAddGroupAtRuntime IsSearchedValue: " & IsSearchedValue.ToString() & " --- " & mySplitStr(0) & " --- " & mySplitStr(1), EventLogEntryType.Information)
+          If IsSearchedValue Then Exit For
 
         Next
 
@@ -459,6 +467,7 @@ Partial Public Class clsReplacements
             If Not String.IsNullOrEmpty(mySplitStr(2)) Then
               If Not myMemberList.Contains(mySplitStr(2).ToLower) Then
                 cUser.MemberOf.Add(mySplitStr(2))
+                myMemberList.Add(mySplitStr(2).ToLower)
                 If Debugmode Then Log.Debug("AutoAddGroupAtRuntime UserGroup added (FOUND): " & mySplitStr(2), EventLogEntryType.Information)
               Else
                 If Debugmode Then Log.Debug("AutoAddGroupAtRuntime UserGroup - User was already in Group (FOUND): " & mySplitStr(2), EventLogEntryType.Information)
@@ -477,6 +486,7 @@ Partial Public Class clsReplacements
             If FoundUserInADGroup Then
               If Not myMemberList.Contains(mySplitStr(3).ToLower) Then
                 cUser.MemberOf.Add(mySplitStr(3))
+                myMemberList.Add(mySplitStr(3).ToLower)
                 If Debugmode Then Log.Debug("AutoAddGroupAtRuntime UserGroup added (NOTFOUND): " & mySplitStr(3), EventLogEntryType.Information)
               Else
                 If Debugmode Then Log.Debug("AutoAddGroupAtRuntime UserGroup - User was already in Group (NOTFOUND): " & mySplitStr(3), EventLogEntryType.Information)
