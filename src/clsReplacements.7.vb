@@ -194,14 +194,14 @@ Partial Public Class clsReplacements
                                     Dim Optionen As String = String.Empty
 
                                     ' With no comma, this throws. The rule is then skipped, and
-                                    ' the error is logged only in debug mode.
+                                    ' the error is logged.
                                     Dim sSearch As String = Value.Substring(0, Value.LastIndexOf(","))
                                     Dim sReplace As String = Value.Substring(Value.LastIndexOf(",") + 1)
 
                                     If Debugmode Then Log.Debug($"ReplacebyRegexInVariable - myVar: {myVar} Pattern {sSearch} Replacement {sReplace}", EventLogEntryType.Information)
                                     cUser = ReplacebyRegexInVariable(myVar, sSearch, sReplace, cUser)
                                 Catch ex As Exception
-                                    If Debugmode Then Log.Debug("Regex ex:" & ex.Message, EventLogEntryType.Information)
+                                    Log.Error($"ERROR ReplacebyRegexInVariable - myVar: {myVar} sTo {sTo} - {ex.Message}")
                                 End Try
                             Else
                                 If Debugmode Then Log.Debug($"ReplaceInVariable - myVar: {myVar} sFor {sFor} sTo {sTo}", EventLogEntryType.Information)
