@@ -529,7 +529,7 @@ Partial Public Class clsReplacements
                 Dim _RuleData() As String = mySettings.INI_3_DefmyDeleteIfEmpty(I).Split(";")
 
                 If Not String.IsNullOrEmpty(_RuleData(0)) Then
-                    Dim _foundEmpty As Boolean
+                    Dim _foundEmpty As Boolean = False
                     ' Checks indexes 0 to Length-3 and stops at the first non-empty value. With
                     ' only two fields the loop does not run, _foundEmpty keeps its default False
                     ' and the rule never fires.
