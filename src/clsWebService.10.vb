@@ -29,9 +29,9 @@ Partial Public Class clsWebService
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function Service_Contact_Create(ByVal user As OofUser, ByVal z As Integer) As Boolean
+        Dim orgMail As String = user.mail
+        Dim orgLogin As String = user.Login
         Try
-            Dim orgMail As String = user.mail
-            Dim orgLogin As String = user.Login
 
             user.mail = user.mail & "-" & z.ToString()
             user.Login = user.Login & "-" & z.ToString()
@@ -230,6 +230,9 @@ Partial Public Class clsWebService
         Catch exWeb As WebException
             Log.[Error](exWeb.Message & "")
             Throw New System.Exception(exWeb.Message.ToString())
+        Finally
+            user.mail = orgMail
+            user.Login = orgLogin
         End Try
     End Function
 
@@ -335,8 +338,8 @@ Partial Public Class clsWebService
 
                     If TypeOf findItemResponse.Items(i) Is Independentsoft.Exchange.Contact Then
 
-                        ' Any exception while reading a single contact is swallowed, and that
-                        ' contact is simply left out of the list.
+                        ' Any exception while reading a single contact is logged, and that
+                        ' contact is left out of the list.
                         Try
 
                             ' Each contact found here is fetched again by its Subject. Create sets
@@ -356,7 +359,7 @@ Partial Public Class clsWebService
                             End If
 
                         Catch ex As Exception
-
+                            Log.Error("Contact_Read_All: " & ex.Message)
                         End Try
                     End If
                 Next
