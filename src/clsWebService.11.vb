@@ -134,6 +134,7 @@ Partial Public Class clsWebService
                 ' The flag is reset for every page, so the folder lookup is repeated once per page
                 ' of 100.
                 Dim bMoveFolderExist As Boolean = False
+                Dim iMovedCount As Integer = 0
 
                 For i As Integer = 0 To itemsResponse.Items.Count - 1
                     If TypeOf itemsResponse.Items(i) Is Independentsoft.Exchange.Appointment Then
@@ -162,6 +163,7 @@ Partial Public Class clsWebService
                             If bMoveFolderExist Then
                                 Dim newApp = myServiceService.MoveItem(itemsResponse.Items(i).ItemId, destFolderID)
 
+                                iMovedCount += 1
                                 Dim newAppId As ItemId = newApp.Items(0).ItemId
                             End If
                         Catch ex As Exception
@@ -170,12 +172,13 @@ Partial Public Class clsWebService
                     End If
                 Next
 
-                ' IndexedPagingOffset is the next start index. Paging ends once it reaches the
+                ' The next start index is IndexedPagingOffset less the items moved out of the view.
+                ' Paging ends once the offset reaches the
                 ' total, and otherwise BgwInfo reports (offset, total) as progress.
                 If itemsResponse.IndexedPagingOffset >= itemsResponse.TotalItemsInView Then
                     Exit Do
                 Else
-                    currentItemIndex = itemsResponse.IndexedPagingOffset
+                    currentItemIndex = itemsResponse.IndexedPagingOffset - iMovedCount
                     RaiseEvent BgwInfo(itemsResponse.IndexedPagingOffset, itemsResponse.TotalItemsInView)
                 End If
             Loop
@@ -363,10 +366,10 @@ Partial Public Class clsWebService
 
 
                                         ' Each occurrence keeps the master's offset: its own start
-                                        ' date plus nTimediff minutes, plus the clone's TFrom when
+                                        ' date plus nTimediff minutes, plus the master's TFrom when
                                         ' set. With no TFrom, -30 gives 23:30 on the previous day.
-                                        If Not String.IsNullOrEmpty(currAppOcc.TFrom) Then
-                                            Dim myTimeArr() As String = Split(currAppOcc.TFrom, ":")
+                                        If Not String.IsNullOrEmpty(aItemProp.TFrom) Then
+                                            Dim myTimeArr() As String = Split(aItemProp.TFrom, ":")
                                             Dim myH As Integer = CInt(myTimeArr(0))
                                             Dim myM As Integer = CInt(myTimeArr(1))
 
