@@ -122,7 +122,7 @@ Partial Public Class clsWebService
                                 End Try
                             Next
 
-                            Dim apiMaster As UserPropertiesInfo
+                            Dim apiMaster As UserPropertiesInfo = api
                             'Read XML-Body
                             If Not String.IsNullOrEmpty(MasterXML) Then
                                 apiMaster = modXMLHelperOoF.xmlService_XmlToAppointment(MasterXML)
@@ -181,7 +181,7 @@ Partial Public Class clsWebService
                                         apInfoNew.Switchfrom = datTemp.AddMinutes(mm)
                                     Else
                                         Dim datTemp As Date
-                                        datTemp = New Date(apiMaster.From.Ticks).Date
+                                        datTemp = New Date(apInfoNew.From.Ticks).Date
                                         datTemp = datTemp.AddMinutes(sMasterTimeDiff)
                                         datTemp = datTemp.AddHours(0)
                                         apInfoNew.Switchfrom = datTemp.AddMinutes(0)
@@ -287,7 +287,7 @@ Partial Public Class clsWebService
         Dim TempOofUsers As New Collections.Generic.SynchronizedCollection(Of String)
 
         Try
-            Dim response As FindItemResponse = myServiceService.FindItem(StandardFolder.Contacts, ContactPropertyPath.AllPropertyPaths, mRestriction)
+            Dim response As FindItemResponse = myServiceService.FindItem(hUserinboxTarget, ContactPropertyPath.AllPropertyPaths, mRestriction)
 
             For i As Integer = 0 To response.Items.Count - 1
                 If TypeOf response.Items(i) Is Contact Then
@@ -323,18 +323,20 @@ Partial Public Class clsWebService
                 ' Matches are read in pages of 100 starting at iOffset.
                 mPageView = New IndexedPageView(iOffset, IndexBasePoint.Beginning, 100)
                 Dim response As FindItemResponse = myServiceService.FindItem(hUserinboxTarget, AppointmentPropertyPath.AllPropertyPaths, mRestriction, mPageView)
+                Dim deletedCount As Integer = 0
                 For i As Integer = 0 To response.Items.Count - 1
                     If TypeOf response.Items(i) Is Contact Then
                         myServiceService.DeleteItem(response.Items(i).ItemId, Independentsoft.Exchange.DeleteType.HardDelete)
+                        deletedCount += 1
                     End If
                 Next
 
                 ' Stop once the offset reached the total. Otherwise report progress and continue
-                ' from the server's offset.
+                ' from the server's offset less the items deleted.
                 If response.IndexedPagingOffset >= response.TotalItemsInView Then
                     Exit While
                 End If
-                iOffset = response.IndexedPagingOffset
+                iOffset = response.IndexedPagingOffset - deletedCount
                 RaiseEvent BgwInfo(response.IndexedPagingOffset, response.TotalItemsInView)
             End While
 
