@@ -23,7 +23,7 @@ Partial Public Class clsWebService
 
     ''' <summary>
     ''' Checks the occurrences of the appointment ExchangeID in order. Returns as soon as an
-    ''' occurrence has an Inner, Outer or Left conflict other than itself.
+    ''' occurrence has an Inner, Outer, Left or Right conflict other than itself.
     ''' </summary>
     Public Function Service_Appointment_GetConflicts_For_Reccurrence(ByVal ExchangeID As String) As List(Of UserPropertiesInfo)
         Try
@@ -36,8 +36,8 @@ Partial Public Class clsWebService
                 ' occurrence starts. E.g. if the first occurrence starts on the 10th, any
                 ' occurrence ending after the 10th eleven months later stops the scan.
                 If o(i).To > o(0).From.AddMonths(11) Then
-                    ' Returns the list as the previous occurrence left it, which is not
-                    ' necessarily empty.
+                    ' Returns the list as the previous occurrence left it, which is
+                    ' empty.
                     Return appOccurrences
                 End If
                 '1. INSIDE, search for space inside the occurrence time range
@@ -155,6 +155,9 @@ Partial Public Class clsWebService
                 Next
                 If index > -1 Then
                     appOccurrences.RemoveAt(index)
+                End If
+                If appOccurrences.Count > 0 Then
+                    Return appOccurrences
                 End If
             Next
             Return appOccurrences
@@ -569,6 +572,7 @@ Partial Public Class clsWebService
                     Log.Debug("DeleteDelegate 5")
                 End If
             Next
+            Return True
         Catch ex As System.Exception
             Dim errorstring As String = "DeleteDelegate Ex: " & arg.Mail & " --- " & ex.ToString
             Log.Debug(errorstring)
