@@ -137,6 +137,13 @@ Partial Public Class clsWebService
                 ' DoWorkHandler looks up arg.Mail in this list, so the skip only works when
                 ' ewsMailbox.EmailAddress equals arg.Mail. The list must not be Nothing here.
                 NotCompletedUsers.Add(ewsMailbox.EmailAddress)
+                ThreadPool.RegisterWaitForSingleObject(tag.AsyncWaitHandle, Sub(state As Object, timedOut As Boolean)
+                                                                                 Try
+                                                                                     cli.EndInvoke(tag)
+                                                                                 Catch ex As Exception
+                                                                                     Log.Debug("DoWork EndInvoke Ex:" & ex.ToString())
+                                                                                 End Try
+                                                                             End Sub, Nothing, System.Threading.Timeout.Infinite, True)
                 Throw New ApplicationException("ERROR - Timeout RuleForwardingUser CHECK/DELETE corrupt rules for user: " & arg.Mail)
             End If
         End If
@@ -194,10 +201,12 @@ Partial Public Class clsWebService
 
                     Dim sFWTo As String = String.Empty
 
-                    ' ForwardAsAttachmentToRecipients(0) is read without a count check. An empty
-                    ' list throws into the outer handler, and ret comes back with its defaults.
+                    ' ForwardAsAttachmentToRecipients(0) is read only when the list is not empty;
+                    ' otherwise the plain forward address below is tried.
                     If arg.ForwardInRuleAsAttachent Then
-                        sFWTo = frRC.Actions.ForwardAsAttachmentToRecipients(0).EmailAddress
+                        If frRC.Actions.ForwardAsAttachmentToRecipients.Count > 0 Then
+                            sFWTo = frRC.Actions.ForwardAsAttachmentToRecipients(0).EmailAddress
+                        End If
                         Try
                             ' The plain forward address is used only when the attachment address
                             ' is empty; an empty ForwardToRecipients is swallowed by this Try.
@@ -256,8 +265,7 @@ Partial Public Class clsWebService
 
 
             ' ReadMessages adds IsRead = True and UnReadMessages adds IsRead = Not True, i.e.
-            ' False. Setting both ANDs the two together, so no message matches. Setting neither
-            ' applies no read filter at all.
+            ' False. Setting both or neither applies no read filter at all.
             Dim qIsRead As New IsEqualTo(MessagePropertyPath.IsRead, ReadMessages)
             Dim qIsNotRead As New IsEqualTo(MessagePropertyPath.IsRead, Not UnReadMessages)
             ' HasAttachments = False adds no filter; it does not select messages without
@@ -267,10 +275,10 @@ Partial Public Class clsWebService
 
             Dim lstRestriction As New List(Of Restriction)
 
-            If ReadMessages Then
+            If ReadMessages AndAlso Not UnReadMessages Then
                 lstRestriction.Add(qIsRead)
             End If
-            If UnReadMessages Then
+            If UnReadMessages AndAlso Not ReadMessages Then
                 lstRestriction.Add(qIsNotRead)
             End If
             If HasAttachments Then
@@ -490,8 +498,7 @@ Partial Public Class clsWebService
         Try
 
 ' The first pass uses ewsService. If it is Nothing or GetAvailability throws anything, control
-' jumps back once with toggleDelegate set. On the second failure Exit Try leaves
-' _availabilityResponse as Nothing.
+' jumps back once with toggleDelegate set. On the second failure the empty list is returned.
 IAGAIN:
 
             Dim mailbox As Independentsoft.Exchange.MailboxData = New MailboxData(sMailbox)
@@ -529,7 +536,7 @@ IAGAIN:
                     toggleDelegate = True
                     GoTo IAGAIN
                 Else
-                    Exit Try
+                    Return _ret
                 End If
             End Try
 
