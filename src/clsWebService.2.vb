@@ -20,14 +20,14 @@ Partial Public Class clsWebService
 
             ' One fixed mailbox address is swapped for another before any other check. The match
             ' ignores case.
-            If sMailbox.ToLower() = "admin@customer.example" Then sMailbox = "support@vendor.example"
+            If sMailbox IsNot Nothing AndAlso sMailbox.ToLower() = "admin@customer.example" Then sMailbox = "support@vendor.example"
 
             If String.IsNullOrEmpty(sMailbox) Then Throw New Exception("Empty E-Mail Adress! Check Active Directory settings.")
 
-            ' A repeat call for the same mailbox returns True at once, without rebuilding
-            ' anything. LastMailBox is recorded before any connection step runs, so it stays set
-            ' even when a later step throws.
-            If LastMailBox = sMailbox Then
+            ' A repeat call for the same mailbox, while a service exists, returns True at once,
+            ' without rebuilding anything. LastMailBox is recorded before any connection step
+            ' runs, so it stays set even when a later step throws.
+            If LastMailBox = sMailbox AndAlso ewsService IsNot Nothing Then
                 Log.Debug("InitSession2010 lastmailbox = " & sMailbox & " - EXIT")
                 Return True
             End If
@@ -262,9 +262,9 @@ Partial Public Class clsWebService
                             bUseToken = True
                         End If
 
-                        ' A token is requested only when none is cached and TokenIsStillValid
+                        ' A token is requested when none is cached or TokenIsStillValid
                         ' reports False. Otherwise the cached token4Oauth is reused.
-                        If bUseToken AndAlso gSettings.token4Oauth Is Nothing AndAlso Not gSettings.TokenIsStillValid() Then
+                        If bUseToken AndAlso (gSettings.token4Oauth Is Nothing OrElse Not gSettings.TokenIsStillValid()) Then
                             bGetToken = True
                         End If
 
@@ -413,8 +413,8 @@ Partial Public Class clsWebService
 
                         Log.Debug($"FixExchangeVersion: {mySettingsOof.INI_FixExchangeVersion} - {rqV}")
 
-                        ewsService.RequestServerVersion = rqV
                         ewsService.RequestServerVersion = HandleExchangeVersion(majorVersion, minorVersion, majorBuildNumber, minorBuildNumber)
+                        ewsService.RequestServerVersion = rqV
                     Else
                         Log.Debug($"Get restriction for Server-Version")
 
