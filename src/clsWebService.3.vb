@@ -76,7 +76,7 @@ Partial Public Class clsWebService
                     ewsDelegateMailbox = New Independentsoft.Exchange.Mailbox(sMailbox)
                     Log.Debug("InitSession2010Delegate DEFCRED 3")
                     InitServiceMailbox()
-                    ewsDelegateService.RequestServerVersion = HandleExchangeVersion(ExchangeversionMajor, ExchangeversionMinor, ExchangeVersionMajorBuildNumber, ExchangeVersionMinorBuildNumber)
+                    If mySettingsOof.INI_FixExchangeVersion <= -1 Then ewsDelegateService.RequestServerVersion = HandleExchangeVersion(ExchangeversionMajor, ExchangeversionMinor, ExchangeVersionMajorBuildNumber, ExchangeVersionMinorBuildNumber)
                 End If
             Else
                 Dim cred As NetworkCredential = New NetworkCredential(User, Password, Domain)
@@ -177,9 +177,9 @@ Partial Public Class clsWebService
                         End If
                         If useOauth Then
 
-                            ' A new token is requested only when one is already held and is no
-                            ' longer valid.
-                            If gSettings.token4Oauth IsNot Nothing AndAlso gSettings.TokenIsStillValid() = False Then
+                            ' A new token is requested when none is held or it is no longer
+                            ' valid.
+                            If gSettings.token4Oauth Is Nothing OrElse gSettings.TokenIsStillValid() = False Then
                                 refreshOauth = True
                             End If
 
@@ -334,7 +334,7 @@ Partial Public Class clsWebService
                     ewsDelegateMailbox = New Independentsoft.Exchange.Mailbox(sMailbox)
                     Log.Debug("InitSession2010Delegate NWCRED 3")
                     InitServiceMailbox()
-                    ewsDelegateService.RequestServerVersion = HandleExchangeVersion(ExchangeversionMajor, ExchangeversionMinor, ExchangeVersionMajorBuildNumber, ExchangeVersionMinorBuildNumber)
+                    If mySettingsOof.INI_FixExchangeVersion <= -1 Then ewsDelegateService.RequestServerVersion = HandleExchangeVersion(ExchangeversionMajor, ExchangeversionMinor, ExchangeVersionMajorBuildNumber, ExchangeVersionMinorBuildNumber)
                 End If
 
             End If
@@ -342,7 +342,7 @@ Partial Public Class clsWebService
             ' The service can be reused across calls. If the impersonated address differs from the
             ' requested mailbox, header and identity are switched to it. The comparison here is
             ' case-sensitive.
-            If ewsDelegateService.ExchangeImpersonation.PrimarySmtpAddress <> sMailbox Then
+            If ewsDelegateService.ExchangeImpersonation Is Nothing OrElse ewsDelegateService.ExchangeImpersonation.PrimarySmtpAddress <> sMailbox Then
                 Log.Debug(String.Format("InitSession2010Delegate CHECKMAILBOX Setting impersonation to {0}", sMailbox))
                 ewsDelegateService.Headers.Item("X-AnchorMailbox") = sMailbox
                 ewsDelegateService.ExchangeImpersonation = New Independentsoft.Exchange.Identity(sMailbox)
