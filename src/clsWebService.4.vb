@@ -24,12 +24,12 @@ Partial Public Class clsWebService
                 myCredential = New System.Net.NetworkCredential(sUser, sPass)
             End If
 
-            ' serverFrom is read before the fallback below, so this call uses ExchangeServer as it
-            ' was. The EWSServerUrl fallback only affects later reads of ExchangeServer.
-            Dim serverFrom As String = gSettings.GlobalSettings.ExchangeServer
+            ' serverFrom is read after the fallback below, so an empty ExchangeServer is replaced
+            ' by EWSServerUrl before this call uses it.
             If String.IsNullOrEmpty(gSettings.GlobalSettings.ExchangeServer) Then
                 gSettings.GlobalSettings.ExchangeServer = gSettings.GlobalSettings.EWSServerUrl
             End If
+            Dim serverFrom As String = gSettings.GlobalSettings.ExchangeServer
 
             Dim getURL As String = String.Empty
             getURL = IIf(gSettings.GlobalSettings.UseSSL2010, "https", "http") & "://" & serverFrom & "/ews/Exchange.asmx"
@@ -49,7 +49,10 @@ Partial Public Class clsWebService
                     If ADConnected Then
                         ' This branch autodiscovers with the caller's own credential and leaves
                         ' IsCloudUser untouched.
-                        getURL = GetAutoDiscoverOutlookInfoICred(myCredential, serverFrom, sMailbox)
+                        Dim sADUrl As String = GetAutoDiscoverOutlookInfoICred(myCredential, serverFrom, sMailbox)
+                        If Not String.IsNullOrEmpty(sADUrl) Then
+                            getURL = sADUrl
+                        End If
                     Else
                         Dim IsCloud As Boolean = False
                         ' Cloud detection starts from the host in the static URL. The autodiscover
@@ -175,10 +178,11 @@ Partial Public Class clsWebService
             Log.Debug("redirect clsWebservice->GetAutoDiscoverOutlookInfoNWCred - get AutodiscoverOutlookProvider for Mailbox: " & outlookProvider.Account.RedirectEmailAddress)
             Try
                 Log.Debug("redirect clsWebservice->GetAutoDiscoverOutlookInfoNWCred - get AutodiscoverOutlookProvider for Mailbox: " & outlookProvider.Account.RedirectEmailAddress)
-                outlookProvider = autodiscoverService.AutodiscoverOutlookProvider(outlookProvider.Account.RedirectEmailAddress)
-                ' mailbox becomes the RedirectEmailAddress of the second response. It is set only
+                Dim sRedirectAddress As String = outlookProvider.Account.RedirectEmailAddress
+                outlookProvider = autodiscoverService.AutodiscoverOutlookProvider(sRedirectAddress)
+                ' mailbox becomes the RedirectEmailAddress of the first response. It is set only
                 ' when the re-query succeeds.
-                mailbox = outlookProvider.Account.RedirectEmailAddress
+                mailbox = sRedirectAddress
             Catch ex As Exception
                 Log.Debug("redirect ERROR: clsWebservice->GetAutoDiscoverOutlookInfoNWCred - Exception in get AutodiscoverOutlookProvider: " & ex.ToString)
             End Try
