@@ -20,7 +20,7 @@ Partial Public Class clsWebService
 
 
         Dim ourMail As String = sMail
-        If sMail.IndexOf("[") > -1 Then
+        If sMail.IndexOf("[") > -1 AndAlso sMail.IndexOf("]", sMail.IndexOf("[")) > -1 Then
             ourMail = sMail.Substring(sMail.IndexOf("[") + 1)
             ourMail = ourMail.Substring(0, ourMail.IndexOf("]"))
         Else
@@ -254,7 +254,7 @@ Partial Public Class clsWebService
         Return oof
     End Function
     ''' <summary>
-    ''' There is no Return statement, so a completed run yields False.
+    ''' Returns True after a completed run.
     ''' </summary>
     Public Function WebServiceGetAndDownloadMail(ByVal sMailbox As String, sSubject As String) As Boolean
         Log.Trace("WebServiceGetAndDownloadMail 1: " & sMailbox)
@@ -274,6 +274,9 @@ Partial Public Class clsWebService
             Dim containsRestriction As New Independentsoft.Exchange.Contains(ItemPropertyPath.Subject, sSubject, ContainmentMode.Prefixed, ContainmentComparison.IgnoreCase)
 
             Dim response As FindItemResponse = ewsService.FindItem(StandardFolder.Inbox, MessagePropertyPath.AllPropertyPaths, containsRestriction)
+
+            Dim sFolder As String = Path.Combine("c:\test", Now.ToString("yyyyMMddHHmmssfff"))
+            Directory.CreateDirectory(sFolder)
 
             ' Only items of type Message are processed. Other item types are skipped.
             For i As Integer = 0 To response.Items.Count - 1
@@ -302,9 +305,9 @@ Partial Public Class clsWebService
                     ' Convert the string into a byte array.
                     Dim bytes As Byte() = myEncoding.GetBytes(sText)
 
-                    ' File names follow the item's position in the response. FileMode.Create
-                    ' overwrites a file from an earlier run with the same index.
-                    Dim eMLFile As String = "c:\test\message" & i & ".eml"
+                    ' File names follow the item's position in the response, inside a folder
+                    ' created for this run.
+                    Dim eMLFile As String = Path.Combine(sFolder, "message" & i & ".eml")
 
                     Using sourceStream As FileStream = New FileStream(eMLFile, FileMode.Create)
 
@@ -312,12 +315,13 @@ Partial Public Class clsWebService
                     End Using
 
 
-                    ewsService.GetMessageFile(message.ItemId).Save("c:\test\message" & i & ".msg", True)
+                    ewsService.GetMessageFile(message.ItemId).Save(Path.Combine(sFolder, "message" & i & ".msg"), True)
 
                 End If
 
             Next
 
+            Return True
 
         Catch ex As Independentsoft.Exchange.ServiceRequestException
             Log.Error("ERROR SRE WebServiceGet: " & ex.Message.ToString())
@@ -337,6 +341,7 @@ Partial Public Class clsWebService
             Log.Trace("WebServiceSet 1: " & sMailbox)
             If oof Is Nothing Then
                 Log.Trace("WebServiceSet - OOF is nothing")
+                Return False
             End If
 
             ' End time is adjusted only when a duration is present and the reply is not being
