@@ -327,6 +327,7 @@ Partial Public Class clsWebService
                                 img = System.Drawing.Image.FromFile(sTempFileName)
                             End If
                             If img IsNot Nothing Then
+                                Using img
 
 
                                 ' The extension of the source picks the output format. Any
@@ -362,6 +363,7 @@ Partial Public Class clsWebService
                                 ' holds no "<". Every identical tag elsewhere in the text is
                                 ' replaced in the same step.
                                 str_Clone = str_Clone.Replace(strPictureTagOrg, strPictureTag)
+                                End Using
                             End If
                         End If
                     End If
@@ -421,8 +423,8 @@ Partial Public Class clsWebService
                 sTemplate = sTemplate.Substring(0, sTemplate.Length - 4) + ".htm"
             End If
         End If
-        If sTemplateName.LastIndexOf("\") > -1 Then
-            sTemplate = sTemplateName.Substring(sTemplateName.LastIndexOf("\") + 1)
+        If sTemplate.LastIndexOf("\") > -1 Then
+            sTemplate = sTemplate.Substring(sTemplate.LastIndexOf("\") + 1)
         End If
 
         Dim sSubject As String = "_ci-oof-template_" & sTemplate & "@defaultdomain.com"
@@ -538,17 +540,19 @@ Partial Public Class clsWebService
                 If myResponse.Items.Count = 0 Then
                     bResult = True
                 End If
+                Dim intDeleted As Integer = 0
                 For i As Integer = 0 To myResponse.Items.Count - 1
                     If TypeOf myResponse.Items(i) Is Independentsoft.Exchange.Contact Then
                         myServiceService.DeleteItem(myResponse.Items(i).ItemId, Independentsoft.Exchange.DeleteType.HardDelete)
+                        intDeleted += 1
                         bResult = True
                     End If
                 Next
-                ' Next set of items.
+                ' Next set of items, less the ones deleted from the view.
                 ' Delta counter for the paging.
-                intResultsRead = myResponse.IndexedPagingOffset
+                intResultsRead = myResponse.IndexedPagingOffset - intDeleted
                 ' Determine wether we've already read all the items.
-                If intResultsRead >= myResponse.TotalItemsInView Then
+                If myResponse.IndexedPagingOffset >= myResponse.TotalItemsInView Then
                     ' We're done so exit the loop.
                     Exit Do
                 End If
@@ -596,17 +600,20 @@ Partial Public Class clsWebService
                 Dim myPageView As New Independentsoft.Exchange.IndexedPageView(intResultsRead, Independentsoft.Exchange.IndexBasePoint.Beginning, 100)
                 Dim myResponse As Independentsoft.Exchange.FindItemResponse
                 myResponse = myServiceService.FindItem(mObjParentFolder, Independentsoft.Exchange.AppointmentPropertyPath.AllPropertyPaths, mContainsCollection, myPageView)
+                Dim intKept As Integer = 0
                 For i As Integer = 0 To myResponse.Items.Count - 1
                     If TypeOf myResponse.Items(i) Is Independentsoft.Exchange.Contact Then
                         myServiceService.DeleteItem(myResponse.Items(i).ItemId, Independentsoft.Exchange.DeleteType.HardDelete)
 
+                    Else
+                        intKept += 1
                     End If
                 Next
                 ' Next set of items.
-                ' Delta counter for the paging.
-                intResultsRead = myResponse.IndexedPagingOffset
+                ' Deleted items drop out of the view, so only the kept ones move the offset.
+                intResultsRead += intKept
                 ' Determine wether we've already read all the items.
-                If intResultsRead >= myResponse.TotalItemsInView Then
+                If myResponse.IndexedPagingOffset >= myResponse.TotalItemsInView Then
                     ' We're done so exit the loop.
                     Exit Do
                 End If
@@ -680,10 +687,11 @@ Partial Public Class clsWebService
         Try
             Log.Debug("UploadTemplates")
             Service_Group_Delete()
-            Service_Group_Create(groups)
+            Return Service_Group_Create(groups)
         Catch ex As Exception
             Log.Error("Exception in Delete DEBUG-Files: " + ex.ToString)
         End Try
+        Return False
     End Function
 
 
