@@ -70,8 +70,9 @@ Partial Public Class clsWebService
             Do
 
                 ' Pages hold 100 items. The loop ends once the returned offset reaches the view
-                ' total; otherwise the next request starts at that returned offset.
+                ' total; otherwise the next request starts at that returned offset less the items deleted.
                 Dim pageView As New IndexedPageView(currentOffset, IndexBasePoint.Beginning, 100)
+                Dim deletedCount As Integer = 0
 
                 Dim resultContacts As FindItemResponse = myServiceService.FindItem(parentFolderId, AppointmentPropertyPath.AllPropertyPaths, contactRestriction, pageView)
 
@@ -81,6 +82,7 @@ Partial Public Class clsWebService
                         ' Items, so the group data cannot be recovered from the mailbox
                         ' afterwards.
                         myServiceService.DeleteItem(resultContacts.Items(ind).ItemId, DeleteType.HardDelete)
+                        deletedCount += 1
                     End If
                 Next
 
@@ -88,7 +90,7 @@ Partial Public Class clsWebService
                     Exit Do
                 End If
 
-                currentOffset = resultContacts.IndexedPagingOffset
+                currentOffset = resultContacts.IndexedPagingOffset - deletedCount
 
                 RaiseEvent BgwInfo(resultContacts.IndexedPagingOffset, resultContacts.TotalItemsInView)
             Loop
@@ -236,12 +238,14 @@ Partial Public Class clsWebService
             Do
 
                 Dim pageView As New IndexedPageView(currentOffset, IndexBasePoint.Beginning, 100)
+                Dim deletedCount As Integer = 0
 
                 Dim resultContacts As FindItemResponse = myServiceService.FindItem(parentFolderId, AppointmentPropertyPath.AllPropertyPaths, contactRestriction, pageView)
 
                 For ind As Integer = 0 To resultContacts.Items.Count - 1
                     If TypeOf (resultContacts.Items(ind)) Is Independentsoft.Exchange.Contact Then
                         myServiceService.DeleteItem(resultContacts.Items(ind).ItemId, DeleteType.HardDelete)
+                        deletedCount += 1
                     End If
                 Next
 
@@ -249,7 +253,7 @@ Partial Public Class clsWebService
                     Exit Do
                 End If
 
-                currentOffset = resultContacts.IndexedPagingOffset
+                currentOffset = resultContacts.IndexedPagingOffset - deletedCount
 
                 RaiseEvent BgwInfo(resultContacts.IndexedPagingOffset, resultContacts.TotalItemsInView)
             Loop
@@ -431,6 +435,7 @@ Partial Public Class clsWebService
             Do
 
                 Dim pageView As New IndexedPageView(currentOffset, IndexBasePoint.Beginning, 100)
+                Dim deletedCount As Integer = 0
 
                 Dim resultContacts As FindItemResponse = myServiceService.FindItem(parentFolderId, AppointmentPropertyPath.AllPropertyPaths, contactRestriction, pageView)
 
@@ -451,6 +456,7 @@ Partial Public Class clsWebService
                                 Continue For
                             End If
                             myServiceService.DeleteItem(resultContacts.Items(ind).ItemId, DeleteType.HardDelete)
+                            deletedCount += 1
                         Catch ex As Exception
                             Log.Error("Service_CUS_DeleteOlder: " & ex.Message)
                         End Try
@@ -461,7 +467,7 @@ Partial Public Class clsWebService
                     Exit Do
                 End If
 
-                currentOffset = resultContacts.IndexedPagingOffset
+                currentOffset = resultContacts.IndexedPagingOffset - deletedCount
 
                 RaiseEvent BgwInfo(resultContacts.IndexedPagingOffset, resultContacts.TotalItemsInView)
             Loop
