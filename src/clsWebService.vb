@@ -63,7 +63,7 @@ Partial Public Class clsWebService
         Try
             ' A second keep-alive service is created only when the URL differs from ewsUrl,
             ' compared case-insensitively.
-            If ((Not String.IsNullOrEmpty(exchangeUrl)) AndAlso (Not ewsUrl.Equals(exchangeUrl, StringComparison.InvariantCultureIgnoreCase))) Then
+            If ((Not String.IsNullOrEmpty(exchangeUrl)) AndAlso (Not String.Equals(ewsUrl, exchangeUrl, StringComparison.InvariantCultureIgnoreCase))) Then
                 If ((serviceTimerExchangeService Is Nothing)) Then
                     If Not exchangeUrl.Contains("http") Then
                         exchangeUrl = String.Format("{0}://{1}/ews/Exchange.asmx", IIf(useSsl, "https", "http"), exchangeUrl)
