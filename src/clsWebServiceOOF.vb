@@ -236,7 +236,7 @@ Partial Public Class clsWebService
                         Dim tempEndpoint As String = GetAutoDiscoverOutlookInfoNWCred(myNWCredentials, sExchServer, gSettings.GlobalSettings.EWSMail)
                         ' An empty autodiscover result keeps the direct URL.
                         If Not String.IsNullOrEmpty(tempEndpoint) Then
-                            myEndPoint = tempEndpoint
+                            myEndPoint = tempEndpoint.Replace("|iscloud", "")
                         End If
                     End If
 
@@ -357,9 +357,11 @@ Partial Public Class clsWebService
 
                 End If
 
-                ' Runs after both branches and so sets the final request version. With a fixed
-                ' version or a failed probe, all four numbers passed are still 0.
-                Me.myServiceService.RequestServerVersion = HandleExchangeVersion(ServerMajorVersion, ServerMinorVersion, ServerMajorBuildNumber, ServerMinorBuildNumber)
+                ' Sets the final request version when no fixed version is configured. With a
+                ' failed probe, all four numbers passed are still 0.
+                If mySettingsOof.INI_FixExchangeVersion <= -1 Then
+                    Me.myServiceService.RequestServerVersion = HandleExchangeVersion(ServerMajorVersion, ServerMinorVersion, ServerMajorBuildNumber, ServerMinorBuildNumber)
+                End If
 
                 Log.Debug(String.Format("GetServerTimeZones {0}", Now))
                 Try
@@ -456,7 +458,7 @@ Partial Public Class clsWebService
                 sWebServer = IIf(gSettings.GlobalSettings.UseSSL2010 = True, "https", "http") & "://" & sExchServer & "/ews/Exchange.asmx"
 
                 If gSettings.GlobalSettings.MultiServer = True AndAlso ADConnected = True Then
-                    sWebServer = GetAutoDiscoverOutlookInfoNWCred(oCredentials, sExchServer, sMailbox)
+                    sWebServer = GetAutoDiscoverOutlookInfoNWCred(oCredentials, sExchServer, sMailbox).Replace("|iscloud", "")
                 End If
 
                 CurrentServer = sWebServer
@@ -489,7 +491,7 @@ Partial Public Class clsWebService
     ''' <remarks></remarks>
     Public Function LogOnAnotherMailBoxWithDefCred(ByVal sUser As String, ByVal sPass As String, ByVal sDomain As String, ByVal sMailbox As String) As Boolean
         ' Despite the name, default credentials are used only when sUser is empty. That path sets
-        ' no proxy and no impersonation, and pNewMailbox stays Nothing.
+        ' no proxy and no impersonation.
         Try
             Dim pNewMailbox As Independentsoft.Exchange.Mailbox = Nothing
             Dim pNewServer As Independentsoft.Exchange.Service = Nothing
@@ -514,6 +516,7 @@ Partial Public Class clsWebService
 
                 CurrentServer = sWebServer
                 pNewServer = New Independentsoft.Exchange.Service(sWebServer, oCredentials)
+                pNewMailbox = New Independentsoft.Exchange.Mailbox(sMailbox)
 
             Else
                 Dim oCredentials As Net.NetworkCredential = Nothing
@@ -542,7 +545,9 @@ Partial Public Class clsWebService
                             If AutoResult.ToLower.EndsWith("|iscloud") Then
                                 bCloud = True
                             End If
-                            sWebServer = AutoResult.Replace("|iscloud", "")
+                            If Not String.IsNullOrEmpty(AutoResult) Then
+                                sWebServer = AutoResult.Replace("|iscloud", "")
+                            End If
                         End If
                     Catch ex As Exception
 
