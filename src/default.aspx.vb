@@ -58,6 +58,7 @@ Public Class DefaultPage
                         Dim selUserDisplayName As String = selUser.OurDisplayName
                         If gSettings.mySelected_user.OurDisplayName = selUserDisplayName Then
                             ShowWarning(clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.CantSelectYourself))
+                            Session("OpenOtherMailbox") = Nothing
                             Return
                         End If
                     Catch ex As Exception
@@ -74,12 +75,15 @@ Public Class DefaultPage
                             For ii As Integer = 0 To selUser.MemberOf.Count - 1
                                 Dim CN_STR As String = String.Empty
                                 Dim befohle_STR As String = String.Empty
-                                If selUser.MemberOf(ii).ToLower().StartsWith("cn=") Then
+                                Dim grpName As String = selUser.MemberOf(ii).ToLower()
+                                If grpName.StartsWith("cn=") Then
                                     CN_STR = "cn="
-                                    Dim beh As Boolean = selUser.MemberOf(ii).ToLower().Contains(",")
+                                    Dim beh As Boolean = grpName.Contains(",")
+                                    grpName = grpName.Substring(CN_STR.Length)
+                                    If beh Then grpName = grpName.Substring(0, grpName.IndexOf(","c))
                                 End If
 
-                                If selUser.MemberOf(ii).ToLower().IndexOf(CN_STR & _AllowedGroup.ToLower()) <> -1 Then
+                                If grpName = _AllowedGroup.ToLower() Then
                                     Log.Debug(String.Format("GAL-OpenUser - User {0} found as Member of {1}.", selUser.Login, _AllowedGroup))
                                     CanOpen = True
                                     Exit For
@@ -95,6 +99,7 @@ Public Class DefaultPage
 
                     If CanOpen = False Then
                         ShowWarning("Access Denied / Zugriff verweigert")
+                        Session("OpenOtherMailbox") = Nothing
                         Return
                     End If
 
@@ -281,7 +286,6 @@ Public Class DefaultPage
                                 oofList.Add(gSettings.cWS.Service_Appointment_GetByExchangeID(_app.ExchangeID))
                             Catch ex As Exception
                                 Log.Error("DisplayAppointments: " & ex.Message & _app.From)
-                                gSettings.cWS.Service_Appointment_Delete(_app.ExchangeID)
                             End Try
                         End If
                     Next
@@ -550,6 +554,10 @@ Public Class DefaultPage
             Dim tempDate As DateTime = sDate
 
             If Not String.IsNullOrEmpty(sTime) Then
+                Dim parsedTime As DateTime
+                If DateTime.TryParse(sTime, CultureInfo.CurrentCulture, DateTimeStyles.NoCurrentDateDefault, parsedTime) Then
+                    Return tempDate.Add(parsedTime.TimeOfDay)
+                End If
                 Dim timePart() As String = Split(sTime, ":")
 
                 Dim hours As Integer = CType(timePart(0), Integer)
@@ -825,7 +833,7 @@ Public Class DefaultPage
 
     Friend Function SetNewEnddateForAppointment(info As UserPropertiesInfo, resource As UserResource) As Boolean
         Try
-            gSettings.cWS.Service_Appointment_Delete(info.ExchangeID)
+            Dim oldExchangeID As String = info.ExchangeID
 
             ' adapt filters
             If Not info.OutOfOffice Then
@@ -852,7 +860,10 @@ Public Class DefaultPage
 
 
             info.eMail = gSettings.mySelected_user.Mail
-            info.ExchangeID = gSettings.cWS.Service_Appointment_Create(info, gSettings.globalRecurrence)
+            Dim newExchangeID As String = gSettings.cWS.Service_Appointment_Create(info, gSettings.globalRecurrence)
+            If String.IsNullOrEmpty(newExchangeID) Then Return False
+            info.ExchangeID = newExchangeID
+            gSettings.cWS.Service_Appointment_Delete(oldExchangeID)
 
             Dim oof As New clsOoFReplacement
 
@@ -928,8 +939,8 @@ Public Class DefaultPage
                 Catch ex As Exception
                     Try
                         Log.Debug("Warning CheckIf_Appointment_IsInTime Handle 2 Ex with TIMEZONEINFO.LOCAL")
-                        toDateUTC = info.To.AddHours(23).AddMinutes(59)
-                        toDateUTC = TimeZoneInfo.ConvertTimeToUtc(toDateUTC.AddSeconds(59), TimeZoneInfo.Local) 'convert to utc
+                        toDateUTC = info.To
+                        toDateUTC = TimeZoneInfo.ConvertTimeToUtc(toDateUTC, TimeZoneInfo.Local) 'convert to utc
                     Catch ex2 As Exception
                         Log.Error("CheckIf_Appointment_IsInTime 2: EX: " & ex.Message)
                     End Try
@@ -1063,7 +1074,7 @@ Public Class DefaultPage
         Dim _value As DateTime = source
         Dim _roundBy As Integer = Convert.ToInt32(type)
         If type = RoundType.Hour Then
-            _value = CStr(DateSerial(source.Year, source.Month, source.Day)) + " " + TimeSerial(source.Hour + 1, 0, 0).ToShortTimeString()
+            _value = DateSerial(source.Year, source.Month, source.Day).AddHours(source.Hour + 1)
         Else
             Dim remainder As Integer
             Math.DivRem(source.Minute, _roundBy, remainder)
