@@ -36,6 +36,8 @@ Public Class errorpage
         formCopyMessage.Visible = Not isPasswordMissingException
         If (Not isPasswordMissingException) Then
             msgExceptionString.Text = $"CI-Oof-Web: {Session("error")}"
+            btnCopy.Attributes("onclick") = "if (navigator.clipboard) { navigator.clipboard.writeText(" &
+                System.Web.HttpUtility.JavaScriptStringEncode(msgExceptionString.Text, True) & "); }"
         End If
         lblErrorRaised.Text = "An error has raised"
 
@@ -74,17 +76,12 @@ Public Class errorpage
         Dim message As String = msgExceptionString.Text
 
         Try
-            ' Clipboard access needs a single-threaded apartment, so the copy runs on its own STA
-            ' thread, which is not awaited.
-            Dim t As New Thread(Sub() System.Windows.Forms.Clipboard.SetText(message))
-            t.SetApartmentState(ApartmentState.STA)
-            t.IsBackground = True
-            t.Name = "CopyToClipboardThread"
-            t.Start()
+            ' The copy itself runs in the user's browser when the button is clicked.
+            Log.Debug("btnCopy_Click: " + message)
         Catch ex As Exception
             Log.Error("btnCopy_Click: " + ex.Message)
         Finally
-            ' This runs even if the thread failed to start, so the user is always redirected.
+            ' This always runs, so the user is always redirected.
             If gSettings.UserLanguage.ToLower.StartsWith("de") Then
                 FlashInfo("Nachricht wurde in die Zwischenablage kopiert.")
             ElseIf gSettings.UserLanguage.ToLower.StartsWith("en") Then
