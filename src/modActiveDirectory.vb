@@ -30,11 +30,15 @@ Module modActiveDirectory
         Try
             ' *authenticate with password.
             Log.Debug("sdom: " & strDomain)
+            If String.IsNullOrEmpty(strPassword) Then Return False
             myDirectory = New DirectoryEntry("LDAP://" & strDomain, strLoginName, strPassword)
-            Dim mySearcher As New DirectorySearcher(myDirectory)
-            mySearcher.PageSize = 9000
-            mySearcher.FindOne()
-            up = True
+            Using myDirectory
+                Using mySearcher As New DirectorySearcher(myDirectory)
+                    mySearcher.PageSize = 9000
+                    mySearcher.FindOne()
+                    up = True
+                End Using
+            End Using
         Catch exp As Exception
             up = False
         End Try
