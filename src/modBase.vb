@@ -62,6 +62,7 @@ Module modBase
         Dim name As String = String.Empty
         Dim text As String = String.Empty
 
+        Try
         While rdr.Read()
             Select Case rdr.NodeType
                 Case XmlNodeType.Element
@@ -84,8 +85,9 @@ Module modBase
                         "Es folgt ein Kommentar: " & rdr.Value)
             End Select
         End While
-
-        rdr.Close()
+        Finally
+            rdr.Close()
+        End Try
         rdr = Nothing
 
 
@@ -371,9 +373,9 @@ Module modBase
                     End If
 
                     ' For a DN such as "CN=Sales,OU=x", the pattern is "cn=sales,", so a group
-                    ' "Sales" does not match "CN=Sales Team,...". Entries without "cn=" are
-                    ' matched as plain substrings.
-                    If user.MemberOf.Item(iGroup).ToLower.IndexOf(b1 & mySingleGroup.ToLower & b2) <> -1 Then
+                    ' "Sales" does not match "CN=Sales Team,...". Entries without "cn=" must
+                    ' equal the group name.
+                    If user.MemberOf.Item(iGroup).ToLower = b1 & mySingleGroup.ToLower OrElse user.MemberOf.Item(iGroup).ToLower.StartsWith(b1 & mySingleGroup.ToLower & ",") Then
                         Log.Debug(String.Format("User {0} found as Member of {1}.", user.Login, mySingleGroup))
                         Dim sTempl = myGroupInfoList(iRow).OOFTemplate
                         ' A matching group with an empty template is skipped, and the search goes
@@ -446,11 +448,11 @@ Module modBase
                 result = False
             End If
 
-            If user.DisplayName.StartsWith("SystemMailbox") Then
+            If If(user.DisplayName, String.Empty).StartsWith("SystemMailbox") Then
                 Log.Debug("User {0} is SystemMailbox", user.Login)
                 result = False
             End If
-            If user.UserPrincipalName.ToLower.StartsWith("SystemMailbox".ToLower) Then
+            If If(user.UserPrincipalName, String.Empty).ToLower.StartsWith("SystemMailbox".ToLower) Then
                 Log.Debug("User {0} is SystemMailbox", user.Login)
                 result = False
             End If
@@ -458,20 +460,20 @@ Module modBase
                 Log.Debug("User {0} is SystemMailbox", user.Login)
                 result = False
             End If
-            If user.UserPrincipalName.ToLower.StartsWith("HealthMailbox".ToLower) Then
+            If If(user.UserPrincipalName, String.Empty).ToLower.StartsWith("HealthMailbox".ToLower) Then
                 Log.Debug("User {0} is HealthMailbox", user.Login)
                 result = False
             End If
-            If user.UserPrincipalName.ToLower.StartsWith("DiscoverySearchMailbox".ToLower) Then
+            If If(user.UserPrincipalName, String.Empty).ToLower.StartsWith("DiscoverySearchMailbox".ToLower) Then
                 Log.Debug("User {0} is DiscoverySearchMailbox", user.Login)
                 result = False
             End If
 
-            If user.UserPrincipalName.ToLower.StartsWith("FederatedEmail".ToLower) Then
+            If If(user.UserPrincipalName, String.Empty).ToLower.StartsWith("FederatedEmail".ToLower) Then
                 Log.Debug("User {0} is FederatedEmail", user.Login)
                 result = False
             End If
-            If user.UserPrincipalName.ToLower.StartsWith("Migration.".ToLower) Then
+            If If(user.UserPrincipalName, String.Empty).ToLower.StartsWith("Migration.".ToLower) Then
                 Log.Debug("User {0} is Migration.", user.Login)
                 result = False
             End If
@@ -540,7 +542,7 @@ Module modBase
                         End If
                     End If
 
-                    If user.MemberOf.Item(iGroup).ToLower.IndexOf(b1 & mySingleGroup.ToLower & b2) <> -1 Then
+                    If user.MemberOf.Item(iGroup).ToLower = b1 & mySingleGroup.ToLower OrElse user.MemberOf.Item(iGroup).ToLower.StartsWith(b1 & mySingleGroup.ToLower & ",") Then
                         Log.Debug(String.Format("CheckforIgnore User {0} found as Member of {1}.", user.Login, mySingleGroup))
                         ' The first matching group by priority decides, whatever its openEnd
                         ' value.
@@ -694,7 +696,7 @@ Module modBase
         oFrom As String, oSubject As String, oBody As String)
 
         ' The body is sent as plain text. A failed send throws to the caller.
-        Dim myMessage As New MailMessage(oFrom, oSendTo) ' create a new email message
+        Using myMessage As New MailMessage(oFrom, oSendTo) ' create a new email message
         myMessage.Subject = oSubject
         myMessage.IsBodyHtml = False
         myMessage.Body = oBody
@@ -702,13 +704,15 @@ Module modBase
         Dim myCrendetials As New Net.NetworkCredential(oUser, oPassword)
 
         ' create an SMTP email client
-        Dim myEmailClient As New SmtpClient(oServer)
+        Using myEmailClient As New SmtpClient(oServer)
         myEmailClient.Host = oServer
         myEmailClient.UseDefaultCredentials = False
         myEmailClient.Credentials = myCrendetials
 
         ' send the email
         myEmailClient.Send(myMessage)
+        End Using
+        End Using
     End Sub
 
     Public Sub EndWithSendEMailReport(eMailBody As String, cSettings As Settings)
