@@ -413,46 +413,46 @@ Module modXMLHelperOoF
 
                     End If
 
-                    ' The count is taken on the list of the object being filled here. The defaults
-                    ' and the blank-Recognition fix below act on
-                    ' gSettings.GlobalSettings.DEFSubject_All_Languages instead. They reach the
+                    ' The count is taken on the list of the object being filled here, and the
+                    ' defaults below are added to that list. The blank-Recognition fix below acts on
+                    ' gSettings.GlobalSettings.DEFSubject_All_Languages instead. It reaches the
                     ' object filled here only when it is that same instance.
                     If .DEFSubject_All_Languages.Count = 0 Then
                         Dim sde1 = New clsSubject
                         sde1.Recognition = "de"
                         sde1.Subject = "Abwesend"
                         sde1.Category = String.Empty
-                        gSettings.GlobalSettings.DEFSubject_All_Languages.Add(sde1)
+                        .DEFSubject_All_Languages.Add(sde1)
 
                         Dim sde2 = New clsSubject
                         sde2.Recognition = "de"
                         sde2.Subject = "Schulung"
                         sde2.Category = String.Empty
-                        gSettings.GlobalSettings.DEFSubject_All_Languages.Add(sde2)
+                        .DEFSubject_All_Languages.Add(sde2)
 
                         Dim sde3 = New clsSubject
                         sde3.Recognition = "de"
                         sde3.Subject = "Urlaub"
                         sde3.Category = String.Empty
-                        gSettings.GlobalSettings.DEFSubject_All_Languages.Add(sde3)
+                        .DEFSubject_All_Languages.Add(sde3)
 
                         Dim sen1 = New clsSubject
                         sen1.Recognition = "en"
                         sen1.Subject = "Out of office"
                         sen1.Category = String.Empty
-                        gSettings.GlobalSettings.DEFSubject_All_Languages.Add(sen1)
+                        .DEFSubject_All_Languages.Add(sen1)
 
                         Dim sen2 = New clsSubject
                         sen2.Recognition = "en"
                         sen2.Subject = "On course"
                         sen2.Category = String.Empty
-                        gSettings.GlobalSettings.DEFSubject_All_Languages.Add(sen2)
+                        .DEFSubject_All_Languages.Add(sen2)
 
                         Dim sen3 = New clsSubject
                         sen3.Recognition = "en"
                         sen3.Subject = "On Holiday"
                         sen3.Category = String.Empty
-                        gSettings.GlobalSettings.DEFSubject_All_Languages.Add(sen3)
+                        .DEFSubject_All_Languages.Add(sen3)
 
                     End If
 
@@ -790,8 +790,8 @@ Module modXMLHelperOoF
 
 
                     ' Entries are "Recognition;Subject;Category", and fewer than three parts
-                    ' aborts the load. Legacy DE and EN entries are appended to the existing list
-                    ' only when this list is empty.
+                    ' aborts the load. Legacy DE and EN entries replace the existing list only
+                    ' when this list is empty and they yield entries.
                     Dim itemCol As List(Of clsSubject) = New List(Of clsSubject)
                     xNodes = xDoc.SelectNodes("/torrilorSettings/DEFSubjects_All_Languages_List/DEFSubjects_All_Languages")
                     For Each node As XmlNode In xNodes
@@ -821,13 +821,13 @@ Module modXMLHelperOoF
                                     sde.Recognition = "de"
                                     sde.Subject = DEFSubject(0)
                                     sde.Category = String.Empty
-                                    .DEFSubject_All_Languages.Add(sde)
+                                    itemCol.Add(sde)
                                 ElseIf DEFSubject.Length = 2 Then
                                     Dim sde = New clsSubject
                                     sde.Recognition = "de"
                                     sde.Subject = DEFSubject(0)
                                     sde.Category = DEFSubject(1)
-                                    .DEFSubject_All_Languages.Add(sde)
+                                    itemCol.Add(sde)
                                 End If
 
                             Next
@@ -845,19 +845,21 @@ Module modXMLHelperOoF
                                     sen.Recognition = "en"
                                     sen.Subject = DEFSubject(0)
                                     sen.Category = String.Empty
-                                    .DEFSubject_All_Languages.Add(sen)
+                                    itemCol.Add(sen)
                                 ElseIf DEFSubject.Length = 2 Then
                                     Dim sen = New clsSubject
                                     sen.Recognition = "en"
                                     sen.Subject = DEFSubject(0)
                                     sen.Category = DEFSubject(1)
-                                    .DEFSubject_All_Languages.Add(sen)
+                                    itemCol.Add(sen)
 
                                 End If
                             Next
                         Catch ex As Exception
 
                         End Try
+
+                        If itemCol.Count <> 0 Then .DEFSubject_All_Languages = itemCol
 
                     End If
 
@@ -949,6 +951,7 @@ Module modXMLHelperOoF
             Log.Error("ReadMainSettingsFromXml - " & ex.Message.ToString)
             Throw New Exception("Error: ReadMainSettingsFromXml - " & ex.Message.ToString)
         End Try
+        rValue = True
         Return rValue
     End Function
 
@@ -1164,18 +1167,22 @@ Module modXMLHelperOoF
                         Dim tb As String() = retval.Split(New Char() {" "c})
                         Dim vb As String() = tb(0).Split(New Char() {"/"c})
                         ' Reorders month/day/year into dd.MM.yyyy, e.g. "3/4/2020" gives
-                        ' "04.03.2020". The time is appended only when exactly three
-                        ' space-separated tokens exist (date, time, AM/PM). A time without a
-                        ' marker, as in "3/4/2020 15:15", is dropped and the result is midnight.
+                        ' "04.03.2020". The time is appended when two or three
+                        ' space-separated tokens exist (date, time, optional AM/PM). A time without
+                        ' a marker, as in "3/4/2020 15:15", is kept as written.
                         retval = Format(CInt(vb(1)), "00") & "." & Format(CInt(vb(0)), "00") & "." & Format(CInt(vb(2)), "0000")
-                        If tb.Length = 3 Then
-                            If tb(2).ToLower = "pm" Then
+                        If tb.Length = 2 OrElse tb.Length = 3 Then
+                            If tb.Length = 3 AndAlso tb(2).ToLower = "pm" Then
                                 Dim sss As String() = tb(1).Split(New Char() {":"c})
                                 ' h Mod 12 + 12 turns PM hours into 24-hour form: 12 PM gives 12
-                                ' and 3 PM gives 15. AM text is kept as written, so "12:30 AM"
-                                ' stays 12:30. Only the hour and minute survive, so "3:15:00 PM"
+                                ' and 3 PM gives 15. AM hours use h Mod 12, so "12:30 AM"
+                                ' becomes 0:30. Only the hour and minute survive, so "3:15:00 PM"
                                 ' becomes "15:15".
                                 Dim hh As Integer = CInt(sss(0)) Mod 12 + 12
+                                tb(1) = hh.ToString & ":" & sss(1)
+                            ElseIf tb.Length = 3 AndAlso tb(2).ToLower = "am" Then
+                                Dim sss As String() = tb(1).Split(New Char() {":"c})
+                                Dim hh As Integer = CInt(sss(0)) Mod 12
                                 tb(1) = hh.ToString & ":" & sss(1)
                             End If
                             retval = retval & " " & tb(1)
