@@ -85,6 +85,7 @@ Partial Public Class OofConfigPage
             Try
                 clsOoFXML.XMLWriterOof(gSettings.XmlFilePath, mySettingsOof)
             Catch ex As Exception
+                Log.Error("Exception XML: " & ex.ToString)
             End Try
 
             ' cWS is cleared first so a new clsWebService is built from the current GlobalSettings
@@ -96,7 +97,10 @@ Partial Public Class OofConfigPage
             gSettings.cWS.Service_Settings_Create("_ci-oof-service_backup@defaultdomain.com")
             ' Create Service-account for OofSettings
             If Not gSettings.cWS.Service_Settings_Create("_ci-oof-service@defaultdomain.com") Then
-                MsgBox("Error in save settings. Check credentials")
+                Log.Error("Error in save settings. Check credentials")
+                RadWindowManager1.RadAlert("Error in save settings. Check credentials", 500, 300, clr(gSettings.UserLanguage).
+                                           ReturnLngString(clsLanguageStringContainer.LngString.ErrorInfo), "callBackFn", "~/images/error.png")
+                Exit Sub
             Else
                 gSettings.GlobalSettings.Templates = gSettings.cWS.Service_Template_List_All()
                 Try
@@ -157,7 +161,9 @@ Partial Public Class OofConfigPage
         Catch ex As Exception
             ' An exception here ends the handler before the batch file step and the redirect, and
             ' SomeChanged stays True.
-            MsgBox(ex.Message)
+            Log.Error("Exception Save: " & ex.ToString)
+            RadWindowManager1.RadAlert(HttpUtility.HtmlEncode(ex.Message), 500, 300, clr(gSettings.UserLanguage).
+                                       ReturnLngString(clsLanguageStringContainer.LngString.ErrorInfo), "callBackFn", "~/images/error.png")
             Exit Sub
         End Try
 
