@@ -489,14 +489,16 @@ Partial Public Class clsMSGOoFService
 
         '##first r2c
         Try
-            ' If the name is shorter than 2 characters, the placeholder is left in the text. l2c
-            ' below removes its placeholder instead.
+            ' If the name is shorter than 2 characters, the placeholder is removed, as l2c below
+            ' removes its placeholder.
             Dim right2Chars As String = Filename_Ext.Substring(Filename_Ext.Length - 2, 2)
             ' The form with a trailing space is replaced first so that space is consumed. The bare
             ' form catches the rest.
             g = Replace(g, "@@r2cOfFile ", right2Chars)
             g = Replace(g, "@@r2cOfFile", right2Chars)
         Catch ex As Exception
+            Log.Debug("ERROR r2c EX: " & ex.ToString)
+            g = Replace(g, "@@r2cOfFile", "")
         End Try
         '##first r2c
 
