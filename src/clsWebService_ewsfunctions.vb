@@ -175,11 +175,12 @@ Partial Public Class clsWebService
                     ewsService.MoveItem(find.Items(i).ItemId, wfolderId)
                 Next
 
-                ' Stops once the returned offset reaches TotalItemsInView.
+                ' Stops once the returned offset reaches TotalItemsInView. The moved items left
+                ' the view, so the next start index is the offset less them.
                 If (find.IndexedPagingOffset >= find.TotalItemsInView) Then
                     Exit Do
                 Else
-                    iOffset = find.IndexedPagingOffset
+                    iOffset = find.IndexedPagingOffset - find.Items.Count
                 End If
 
             Loop
@@ -272,6 +273,7 @@ Partial Public Class clsWebService
                 ' Counted before moving, so both modes report the same total.
                 intItemsMoved += find.Items.Count
 
+                Dim iMovedCount As Integer = 0
                 If bJustShowItemsCount = False Then
 
                     For i = 0 To find.Items.Count - 1
@@ -279,6 +281,7 @@ Partial Public Class clsWebService
                         ' holding folder.
                         Try
                             ewsService.MoveItem(find.Items(i).ItemId, rootFolderid)
+                            iMovedCount += 1
                         Catch ex As Exception
                         End Try
                     Next
@@ -290,7 +293,7 @@ Partial Public Class clsWebService
                 If (find.IndexedPagingOffset >= find.TotalItemsInView) Then
                     Exit Do
                 Else
-                    iOffset = find.IndexedPagingOffset
+                    iOffset = find.IndexedPagingOffset - iMovedCount
                 End If
 
             Loop
