@@ -212,6 +212,7 @@ Partial Public Class clsWebService
                 ' returned.
                 Dim oPageView As New Independentsoft.Exchange.IndexedPageView(indexBasePointbeginning, Independentsoft.Exchange.IndexBasePoint.Beginning, 100)
                 Dim oDuplicateResponse As Independentsoft.Exchange.FindItemResponse = myServiceService.FindItem(oTORRILORFolderId, AppointmentPropertyPath.AllPropertyPaths, oDuplicateRestrictio, oPageView)
+                Dim deletedCount As Integer = 0
 
                 For i As Integer = 0 To oDuplicateResponse.Items.Count - 1
                     If TypeOf (oDuplicateResponse.Items(i)) Is Independentsoft.Exchange.Contact Then
@@ -224,6 +225,7 @@ Partial Public Class clsWebService
                             ' not moved to Deleted Items. The method then falls through to
                             ' creating a fresh contact.
                             myServiceService.DeleteItem(oDuplicateResponse.Items(i).ItemId, Independentsoft.Exchange.DeleteType.HardDelete)
+                            deletedCount += 1
                             oDuplicateContact = Nothing
                         End If
                     End If
@@ -236,7 +238,7 @@ Partial Public Class clsWebService
                     Exit Do
                 End If
 
-                indexBasePointbeginning = oDuplicateResponse.IndexedPagingOffset
+                indexBasePointbeginning = oDuplicateResponse.IndexedPagingOffset - deletedCount
 
                 RaiseEvent BgwInfo(oDuplicateResponse.IndexedPagingOffset, oDuplicateResponse.TotalItemsInView)
 
