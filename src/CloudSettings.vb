@@ -661,14 +661,14 @@ Public Class CloudSettings
                     Dim s_cn As String = String.Empty
                     Dim s_ou As String = String.Empty
                     ' For a DN like "CN=Sales,OU=X" the search is "cn=sales,", so
-                    ' "CN=SalesTeam,..." does not match Sales. A DN not starting with "cn=" gets a
-                    ' plain substring search for the group name.
+                    ' "CN=SalesTeam,..." does not match Sales. A DN not starting with "cn=" must
+                    ' equal the group name.
                     If user.MemberOf(i2).ToLower.StartsWith("cn=") Then
                         s_cn = "cn="
                         If user.MemberOf(i2).ToLower.Contains(",") Then s_ou = ","
                     End If
 
-                    If user.MemberOf(i2).ToLower.IndexOf(s_cn & Gr.ToLower & s_ou) <> -1 Then
+                    If user.MemberOf(i2).ToLower = s_cn & Gr.ToLower OrElse user.MemberOf(i2).ToLower.StartsWith(s_cn & Gr.ToLower & ",") Then
                         Log.Debug(String.Format("User {0} found as Member of {1}.", user.Login, Gr))
                         lret = True
                         Exit For
