@@ -1515,6 +1515,8 @@ Public Class clsOoFReplacement
                 Else
                     p2 = InStr(p1, str_Source, vbCrLf)
                 End If
+                ' No CRLF after the token: the line runs to the end of the text.
+                If p2 = 0 Then p2 = Len(str_Source) + 1
                 Dim z As String
                 z = str_Source
                 str_Source = Left(z, p1)
@@ -2279,10 +2281,10 @@ Public Class clsOoFReplacement
                 Dim p1, p2, p3, p4 As Integer
 
                 p1 = InStr(str_Source, str_Var) - 1
-                p2 = InStr(p1, str_Source, "<br>")
+                p2 = InStr(Math.Max(p1, 1), str_Source, "<br>")
                 ' Only the literal "<hr>" counts as a separator here; "<hr />" or an <hr> with
                 ' attributes is not matched.
-                p3 = InStr(p1, str_Source, "<hr>")
+                p3 = InStr(Math.Max(p1, 1), str_Source, "<hr>")
                 If p3 > 0 Then
                     ' When an <hr> comes before the next <br>, the cut has to stop in front of the
                     ' <hr> so that rule stays in the output. p2 is set 4 back here, and the +4
@@ -2296,6 +2298,8 @@ Public Class clsOoFReplacement
                 ' +4 moves past the four characters of "<br>", so that break goes with the removed
                 ' line.
                 If p2 > 0 Then p2 = p2 + 4
+                ' No break after the token: the line ends with it, the text after it stays.
+                If p2 = 0 Then p2 = p1 + str_Var.Length + 1
                 Dim sz As String
                 Dim sz1 As String
                 Dim sz2 As String
