@@ -877,6 +877,7 @@ Public Class clsLanguageStringContainer
 						' There is no exception handling here. Malformed XML makes Read throw out
 						' of the constructor before BaseLanguage is assigned, and the next
 						' instance tries the file again.
+						Try
 						While (reader.Read())
 							Select Case reader.NodeType
 								' Only the element name is taken. Attributes are never visited, so
@@ -909,8 +910,10 @@ Public Class clsLanguageStringContainer
 							End Select
 						End While
 						' Closing here releases the file handle before the list is published and
-						' the fields are filled.
+						' the fields are filled, also when a duplicate key ends the reading.
+						Finally
 						reader.Close()
+						End Try
 						reader = Nothing
 
 						' The list is published only after the whole file has been read. A parse
