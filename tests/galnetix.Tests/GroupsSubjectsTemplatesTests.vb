@@ -91,6 +91,10 @@ Public Class GroupsSubjectsTemplatesTests
             s.Click("UpdateButton")
             Assert.Equal(-1, RowOf(s, "Course " & id))
             Assert.Equal("Blue", Rows(s)(RowOf(s, "Seminar " & id))(1))
+            ' The default list offers each subject once.
+            Dim list As String = Regex.Match(s.Html, "cboDefaultSubject_List"">(.*?)</datalist>", RegexOptions.Singleline).Groups(1).Value
+            Dim offered As List(Of String) = Regex.Matches(list, "<option value=""([^""]*)""").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList()
+            Assert.Equal(offered.Distinct(), offered)
             s.SetField("cboDefaultSubject", "Seminar " & id)
             s.Click("bnDefaultOK")
 

@@ -114,6 +114,9 @@ Public Class MailboxLayoutTests
             s.SetField("cbNewUser", "<Select user...>")
             s.PostBack("cbNewUser")
             Assert.EndsWith("/OofGal.aspx", s.Url.AbsolutePath)
+            s.SetField("tbSearchFor", "zzzz")
+            s.Click("btnSearch")
+            Assert.Contains("No data found.", s.Html)
             s.SetField("tbSearchFor", "car")
             s.Click("btnSearch")
             s.Click("gvGalUser", "Select$0")
@@ -157,6 +160,15 @@ Public Class MailboxLayoutTests
             s.Click("btnAccept")
             Assert.EndsWith("/Default.aspx", s.Url.AbsolutePath)
             Assert.Equal("ben@galnetix.test", NavUser(s))
+        End Using
+        ' A link that opens the own mailbox is refused once; the next overview shows no warning.
+        Using s As New WebSession(_site.BaseUrl)
+            s.Get("logon.aspx?om=admin")
+            s.SetField("txtLogin", "admin")
+            s.Click("btnLogin")
+            Assert.Contains("select yourself", s.Html)
+            s.Get("default.aspx")
+            Assert.DoesNotContain("select yourself", s.Html)
         End Using
     End Sub
 

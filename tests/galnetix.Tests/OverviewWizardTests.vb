@@ -200,6 +200,9 @@ Public Class OverviewWizardTests
             Next
             StartAbsence(s, "After", first.AddDays(5), first.AddDays(6))
             Assert.EndsWith("/OofAction2.aspx", s.Url.AbsolutePath)
+            ' The all-day absence ends at the start of the next day, which is still free.
+            StartAbsence(s, "Day after", first.AddDays(5), first.AddDays(5))
+            Assert.EndsWith("/OofAction2.aspx", s.Url.AbsolutePath)
         End Using
     End Sub
 
@@ -218,6 +221,8 @@ Public Class OverviewWizardTests
 
         Assert.Equal("Hello Anna Adler" & nl & "From 05.03.2026 to x 2026-03-09" & nl & "Ext " & nl & "NoFwd " & nl & "End",
                      r.ReplaceTxTVariable(user, text, True, settings))
+        ' The line of an empty field goes also when it ends the text.
+        Assert.Equal("Hello Anna Adler", r.ReplaceTxTVariable(user, "Hello ##givenName ##sn" & nl & "Phone: ##telephoneNumber", True, settings))
 
         user.AltRecipient = "Ben Becker"
         Assert.Equal("Hello Anna Adler" & nl & "From 05.03.2026 to x 2026-03-09" & nl & "Int " & nl & "Fwd  Ben Becker" & nl & "End",
