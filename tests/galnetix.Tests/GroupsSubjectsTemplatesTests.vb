@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Admin jobs of issue 9: groups (OoFGroups.aspx), subjects (OofSubject.aspx), templates
+''' Admin jobs: groups (OoFGroups.aspx), subjects (OofSubject.aspx), templates
 ''' (OoFTemplates.aspx) and the template editor (disclaimereditor.aspx), signed in as admin.
 ''' </summary>
 <Collection("site")>

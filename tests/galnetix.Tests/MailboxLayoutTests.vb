@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Issue 8 jobs 4–8 through the site (dashboard, address list, other mailbox, work-life balance,
+''' The mailbox jobs through the site (dashboard, address list, other mailbox, work-life balance,
 ''' layout), then the rules they rest on (in-time checks, working days, start switches).
 ''' </summary>
 <Collection("site")>

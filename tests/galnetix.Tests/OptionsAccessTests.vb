@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Admin jobs of issue 9: the options (OofConfig.aspx) and the access table (OofUsers2.aspx),
+''' Admin jobs: the options (OofConfig.aspx) and the access table (OofUsers2.aspx),
 ''' signed in as admin; then the settings file and the users-table contact they rest on.
 ''' </summary>
 <Collection("site")>

@@ -4,7 +4,7 @@ Imports System.Text.RegularExpressions
 Imports System.Xml.Linq
 
 ''' <summary>
-''' Issue 8 jobs 1 and 2: the overview (default.aspx) and the new/edit absence wizard
+''' The overview (default.aspx) and the new/edit absence wizard
 ''' (OofAction → OofAction2 → OofAction3), through the running site.
 ''' </summary>
 <Collection("site")>

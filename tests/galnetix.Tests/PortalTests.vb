@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Jobs of issue 7 that join the cloud portal stand-in (stubs/CloudPortal, customers.json): Connect
+''' Jobs that join the cloud portal stand-in (stubs/CloudPortal, customers.json): Connect
 ''' and Change on OofConfig.aspx, the licence state on its load, cloud mode with OAuth, and the user
 ''' look-up that falls back to the portal. Tests that save leave the portal disconnected again.
 ''' </summary>

@@ -1,6 +1,6 @@
 Imports System.Net
 
-''' <summary>Sign-in on logon.aspx, the start of every visit (issue 6).</summary>
+''' <summary>Sign-in on logon.aspx, the start of every visit.</summary>
 <Collection("site")>
 Public Class SignInTests
 
