@@ -1,6 +1,6 @@
 ' Stand-in for the vendor's cloud portal services, written from this project's callers: the reply
 ' types of the operations they call, in the element order their message contracts read
-' (src/RequestPageHttp/returnString.vb, Reference.vb; src/RequestPageHttp/Reference.4.vb for the
+' (src/RequestPageHttp/returnString.vb, Reference.vb; src/RequestPageHttp/Reference.SoapClient.vb for the
 ' token service's returnString). Sent in http://tempuri.org/ by the services.
 Imports System.Xml.Serialization
 
