@@ -659,13 +659,11 @@ Public Class CloudSettings
                 Dim Gr As String = eu.UserAlias.Substring(10)
                 For i2 As Integer = 0 To user.MemberOf.Count - 1
                     Dim s_cn As String = String.Empty
-                    Dim s_ou As String = String.Empty
                     ' For a DN like "CN=Sales,OU=X" the search is "cn=sales,", so
                     ' "CN=SalesTeam,..." does not match Sales. A DN not starting with "cn=" must
                     ' equal the group name.
                     If user.MemberOf(i2).ToLower.StartsWith("cn=") Then
                         s_cn = "cn="
-                        If user.MemberOf(i2).ToLower.Contains(",") Then s_ou = ","
                     End If
 
                     If user.MemberOf(i2).ToLower = s_cn & Gr.ToLower OrElse user.MemberOf(i2).ToLower.StartsWith(s_cn & Gr.ToLower & ",") Then

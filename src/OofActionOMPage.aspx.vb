@@ -498,7 +498,7 @@ Public Class OofActionOMPage
             If Not String.IsNullOrEmpty(Searchfor) Then
                 lblSearchInfo.Text = clr(gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.sSearchRunning)
                 btnSearch.Enabled = False
-                startTime = CType(DateTime.Now, DateTime)
+                startTime = DateTime.Now
 
                 If gSettings.cWS Is Nothing Then
                     gSettings.cWS = New clsWebService(gSettings.GlobalSettings, False)
@@ -529,7 +529,7 @@ Public Class OofActionOMPage
                 Next
             End If
 
-            EndTime = CType(DateTime.Now, DateTime)
+            EndTime = DateTime.Now
             elapsedTicks = EndTime.Ticks - startTime.Ticks
             elapsedSpan = New TimeSpan(elapsedTicks)
 

@@ -298,7 +298,6 @@ Partial Public Class clsReplacements
           If nPosTD > 0 AndAlso nPosTD < nPosbr Then
             ' A closer </td> ends the line here and is kept.
             nPosbr = nPosTD
-            nPosbr = nPosbr
           End If
         End If
         ' No break after the variable: the line ends with the variable, the text after it stays.

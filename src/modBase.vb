@@ -364,12 +364,8 @@ Module modBase
                 Log.Trace(String.Format("Check if User {0} in Group {1}.", user.Login, mySingleGroup))
                 For iGroup = 0 To user.MemberOf.Count - 1
                     Dim b1 As String = String.Empty
-                    Dim b2 As String = String.Empty
                     If user.MemberOf.Item(iGroup).ToLower.StartsWith("cn=") Then
                         b1 = "cn="
-                        If user.MemberOf.Item(iGroup).ToLower.Contains(",") Then
-                            b2 = ","
-                        End If
                     End If
 
                     ' For a DN such as "CN=Sales,OU=x", the pattern is "cn=sales,", so a group
@@ -534,12 +530,8 @@ Module modBase
                 Log.Debug(String.Format("CheckforIgnore Check if User {0} in Group {1}.", user.Login, mySingleGroup))
                 For iGroup = 0 To user.MemberOf.Count - 1
                     Dim b1 As String = String.Empty
-                    Dim b2 As String = String.Empty
                     If user.MemberOf.Item(iGroup).ToLower.StartsWith("cn=") Then
                         b1 = "cn="
-                        If user.MemberOf.Item(iGroup).ToLower.Contains(",") Then
-                            b2 = ","
-                        End If
                     End If
 
                     If user.MemberOf.Item(iGroup).ToLower = b1 & mySingleGroup.ToLower OrElse user.MemberOf.Item(iGroup).ToLower.StartsWith(b1 & mySingleGroup.ToLower & ",") Then
