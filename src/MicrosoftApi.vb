@@ -66,6 +66,17 @@ Public Class MicrosoftApi
         End Get
     End Property
 
+    ''' <summary>
+    ''' The error body of the response, which is disposed here; the exception's message when
+    ''' there is no response, as on a network error.
+    ''' </summary>
+    Private Shared Function ReadErrorResponse(wex As WebException) As String
+        If wex.Response Is Nothing Then Return wex.Message
+        Using errResp = wex.Response, reader = New StreamReader(errResp.GetResponseStream())
+            Return reader.ReadToEnd()
+        End Using
+    End Function
+
     'Logout
     Public Function GetLogoutUrl(ByVal redirectUri As String) As String
         Return String.Format("https://{0}/common/oauth2/logout?post_logout_redirect_uri={1}", OAuthEndpoint, HttpUtility.UrlEncode(redirectUri))
@@ -107,11 +118,7 @@ Public Class MicrosoftApi
                 Dim responseText = wc.UploadString(tokenEndpoint, "POST", reqParams.ToQueryString)
                 Return responseText
             Catch wex As WebException
-                If wex.Response IsNot Nothing Then
-                    Using errResp = wex.Response, reader = New StreamReader(errResp.GetResponseStream())
-                        Dim resp = reader.ReadToEnd()
-                    End Using
-                End If
+                ReadErrorResponse(wex)
                 Throw wex
             End Try
         End Using
@@ -181,12 +188,7 @@ Public Class MicrosoftApi
                     Catch wex As WebException
                         ' The token endpoint's error body is read so that it lands in the
                         ' debug log before the exception is rethrown.
-                        Dim resp As String = wex.Message
-                        If wex.Response IsNot Nothing Then
-                            Using errResp = wex.Response, reader = New StreamReader(errResp.GetResponseStream())
-                                resp = reader.ReadToEnd()
-                            End Using
-                        End If
+                        Dim resp As String = ReadErrorResponse(wex)
                         Log.Debug(String.Format("RequestUpdaterTokenJson Error WebException: {0}", resp))
                         Throw wex
                     Catch e As Exception
@@ -219,12 +221,7 @@ Public Class MicrosoftApi
                         Dim responseText = wc1.UploadString(tokenEndpoint, "POST", s)
                         Return responseText
                     Catch wex As WebException
-                        Dim resp As String = wex.Message
-                        If wex.Response IsNot Nothing Then
-                            Using errResp = wex.Response, reader = New StreamReader(errResp.GetResponseStream())
-                                resp = reader.ReadToEnd()
-                            End Using
-                        End If
+                        Dim resp As String = ReadErrorResponse(wex)
                         Log.Debug(String.Format("RequestUpdaterTokenRefreshJson Error WebException: {0}", resp))
                         Throw wex
                     Catch e As Exception
