@@ -12,6 +12,8 @@ Public Class OofAction3Page
     Private Log As Logger = LogManager.GetLogger("OofActionPage")
 
     Private _resource As UserResource
+    ' The answer to the switch question, once given, for the edit's second pass through Save.
+    Private _switchAnswer As Boolean? = Nothing
 
     ''' <summary>
     ''' The page object is created per request, so these texts live for one request only and are
@@ -324,9 +326,19 @@ Public Class OofAction3Page
 
                     If CheckDataForSave() = False Then Exit Sub
 
-                    ' The old appointment is deleted before the question panel can appear. After
-                    ' that, the new one is only created once the user answers Yes or No. If the
-                    ' delete fails, the save stops and nothing is recreated.
+                    ' When the period covers the current time, the user is asked whether to switch
+                    ' the auto-reply on now. The old appointment is deleted only once the answer is
+                    ' in (btnQuestionClick runs Save again with it), so leaving at the question
+                    ' keeps it.
+                    If _switchAnswer Is Nothing AndAlso clsCheckAppointment.CheckIf_Appointment_IsInTime_WithDateTime(ModBase.gSettings.Item, Now(), True) Then
+                        pnlMainButtons.Visible = False
+                        pnlQuestion.Visible = True
+                        lblQuestion.Text = ModBase.clr(ModBase.gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.CurrentDayinRange) & Environment.NewLine &
+                            ModBase.clr(ModBase.gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.ShouldIChangeorRefresh)
+                        Exit Sub
+                    End If
+
+                    ' If the delete fails, the save stops and nothing is recreated.
                     Try
                         ModBase.gSettings.cWS.Service_Appointment_Delete(ModBase.gSettings.Item.ExchangeID)
                     Catch ex As Exception
@@ -369,18 +381,9 @@ Public Class OofAction3Page
                         End Try
 
                     End If
-                    ' When the period covers the current time, the user is asked whether to switch
-                    ' the auto-reply on now; Yes passes True to OnNewOrEditOofAppointment.
-                    If clsCheckAppointment.CheckIf_Appointment_IsInTime_WithDateTime(ModBase.gSettings.Item, Now(), True) Then
-                        pnlMainButtons.Visible = False
-                        pnlQuestion.Visible = True
-                        lblQuestion.Text = ModBase.clr(ModBase.gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.CurrentDayinRange) & Environment.NewLine &
-                            ModBase.clr(ModBase.gSettings.UserLanguage).ReturnLngString(clsLanguageStringContainer.LngString.ShouldIChangeorRefresh)
-                        Exit Sub
-                    Else
-                        If OnNewOrEditOofAppointment(ModBase.gSettings.Item, False) Then
-                            Response.Redirect("Default.aspx", EndResponse:=True)
-                        End If
+                    ' Yes passes True to OnNewOrEditOofAppointment.
+                    If OnNewOrEditOofAppointment(ModBase.gSettings.Item, _switchAnswer.GetValueOrDefault) Then
+                        Response.Redirect("Default.aspx", EndResponse:=True)
                     End If
 
                 Case CloudSettings.myMode.NewData, CloudSettings.myMode.NewSerieData
@@ -527,7 +530,12 @@ Public Class OofAction3Page
         End If
 
         Select Case ModBase.gSettings.ActionMode
-            Case CloudSettings.myMode.NewData, CloudSettings.myMode.EditData, CloudSettings.myMode.NewSerieData
+            Case CloudSettings.myMode.EditData
+                ' The edit's Save goes on with the answer: the old appointment is replaced now.
+                _switchAnswer = bSwitchToOoF
+                btnNewEditDelete_click(btnSave, e)
+                Exit Sub
+            Case CloudSettings.myMode.NewData, CloudSettings.myMode.NewSerieData
                 If OnNewOrEditOofAppointment(ModBase.gSettings.Item, bSwitchToOoF) Then
                     Response.Redirect("Default.aspx", EndResponse:=True)
                 Else
