@@ -686,6 +686,15 @@ Public Class clsOoFReplacement
             sTxtToFind = sTxtToFind.Replace("@@postOfficeBox", _user.postOfficeBox)
             sTxtToFind = sTxtToFind.Replace("##postOfficeBox", _user.postOfficeBox)
 
+            ' logonWorkstations runs before l because "@@l" and "##l" are prefixes of the
+            ' logonWorkstations placeholders.
+            If _user.logonWorkstations = "" Then
+                sTxtToFind = sTxtToFind.Replace("@@logonWorkstations ", _user.logonWorkstations)
+                sTxtToFind = ReplaceInTXT(sTxtToFind, "##logonWorkstations")
+            End If
+            sTxtToFind = sTxtToFind.Replace("@@logonWorkstations", _user.logonWorkstations)
+            sTxtToFind = sTxtToFind.Replace("##logonWorkstations", _user.logonWorkstations)
+
             If _user.l = "" Then
                 sTxtToFind = sTxtToFind.Replace("@@l ", _user.l)
                 sTxtToFind = ReplaceInTXT(sTxtToFind, "##l")
@@ -727,13 +736,6 @@ Public Class clsOoFReplacement
             End If
             sTxtToFind = sTxtToFind.Replace("@@sAMAccountName", _user.Login)
             sTxtToFind = sTxtToFind.Replace("##sAMAccountName", _user.Login)
-
-            If _user.logonWorkstations = "" Then
-                sTxtToFind = sTxtToFind.Replace("@@logonWorkstations ", _user.logonWorkstations)
-                sTxtToFind = ReplaceInTXT(sTxtToFind, "##logonWorkstations")
-            End If
-            sTxtToFind = sTxtToFind.Replace("@@logonWorkstations", _user.logonWorkstations)
-            sTxtToFind = sTxtToFind.Replace("##logonWorkstations", _user.logonWorkstations)
 
             If _user.profilePath = "" Then
                 sTxtToFind = sTxtToFind.Replace("@@profilePath ", _user.profilePath)
@@ -1066,7 +1068,7 @@ Public Class clsOoFReplacement
             sTxtToFind = sTxtToFind.Replace("@@oofNotTimeFrom", String.Empty)
             sTxtToFind = sTxtToFind.Replace("##oofNotTimeFrom", String.Empty)
 
-            If _user.oofTimeTo = "" Then
+            If String.IsNullOrEmpty(_user.oofTimeTo) = False Then
                 sTxtToFind = sTxtToFind.Replace("@@oofNotTimeTo ", String.Empty)
                 sTxtToFind = ReplaceInTXT(sTxtToFind, "##oofNotTimeTo")
             End If
@@ -1627,6 +1629,11 @@ Public Class clsOoFReplacement
             sTxtToFind = sTxtToFind.Replace("@@postOfficeBox", _user.postOfficeBox)
             sTxtToFind = sTxtToFind.Replace("##postOfficeBox", _user.postOfficeBox)
 
+            ' logonWorkstations runs before l, whose placeholders are its prefixes.
+            If _user.logonWorkstations = "" Then sTxtToFind = sTxtToFind.Replace("@@logonWorkstations ", _user.logonWorkstations) : sTxtToFind = ReplaceInHTM(sTxtToFind, "##logonWorkstations")
+            sTxtToFind = sTxtToFind.Replace("@@logonWorkstations", _user.logonWorkstations)
+            sTxtToFind = sTxtToFind.Replace("##logonWorkstations", _user.logonWorkstations)
+
             If _user.l = "" Then sTxtToFind = sTxtToFind.Replace("@@l ", _user.l) : sTxtToFind = ReplaceInHTM(sTxtToFind, "##l")
             sTxtToFind = sTxtToFind.Replace("@@l", _user.l)
             sTxtToFind = sTxtToFind.Replace("##l", _user.l)
@@ -1651,10 +1658,6 @@ Public Class clsOoFReplacement
             If _user.Login = "" Then sTxtToFind = sTxtToFind.Replace("@@sAMAccountName ", _user.Login) : sTxtToFind = ReplaceInHTM(sTxtToFind, "##sAMAccountName")
             sTxtToFind = sTxtToFind.Replace("@@sAMAccountName", _user.Login)
             sTxtToFind = sTxtToFind.Replace("##sAMAccountName", _user.Login)
-
-            If _user.logonWorkstations = "" Then sTxtToFind = sTxtToFind.Replace("@@logonWorkstations ", _user.logonWorkstations) : sTxtToFind = ReplaceInHTM(sTxtToFind, "##logonWorkstations")
-            sTxtToFind = sTxtToFind.Replace("@@logonWorkstations", _user.logonWorkstations)
-            sTxtToFind = sTxtToFind.Replace("##logonWorkstations", _user.logonWorkstations)
 
             If _user.profilePath = "" Then sTxtToFind = sTxtToFind.Replace("@@profilePath ", _user.profilePath) : sTxtToFind = ReplaceInHTM(sTxtToFind, "##profilePath")
             sTxtToFind = sTxtToFind.Replace("@@profilePath", _user.profilePath)
@@ -1898,7 +1901,7 @@ Public Class clsOoFReplacement
             sTxtToFind = sTxtToFind.Replace("@@oofNotTimeFrom", String.Empty)
             sTxtToFind = sTxtToFind.Replace("##oofNotTimeFrom", String.Empty)
 
-            If _user.oofTimeTo = "" Then
+            If String.IsNullOrEmpty(_user.oofTimeTo) = False Then
                 sTxtToFind = sTxtToFind.Replace("@@oofNotTimeTo ", String.Empty)
                 sTxtToFind = ReplaceInHTM(sTxtToFind, "##oofNotTimeTo")
             End If

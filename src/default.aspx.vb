@@ -835,6 +835,14 @@ Public Class DefaultPage
         Try
             Dim oldExchangeID As String = info.ExchangeID
 
+            ' An absence that starts today has no past part to keep: ending it yesterday would end
+            ' it before its start, so it is only removed.
+            If info.From.Date >= Today Then
+                gSettings.cWS.Service_Appointment_Delete(oldExchangeID)
+                Return True
+            End If
+
+
             ' adapt filters
             If Not info.OutOfOffice Then
                 If Not String.IsNullOrEmpty(info.TFrom) Then

@@ -49,7 +49,7 @@ Public Class OverviewWizardTests
     Public Sub WizardSavesRunningAbsenceSwitchesOofOnWithDeputyAndInOfficeEndsIt()
         Dim subject As String = "Trip " & Guid.NewGuid().ToString("N").Substring(0, 8)
         Using s As WebSession = _site.SignIn("anna")
-            StartAbsence(s, subject, Today, Today.AddDays(2))
+            StartAbsence(s, subject, Today.AddDays(-1), Today.AddDays(2))
             Assert.EndsWith("/OofAction2.aspx", s.Url.AbsolutePath)
             s.Click("btnSearchOpen")
             s.SetField("tbSearchFor", "ben")
@@ -63,7 +63,7 @@ Public Class OverviewWizardTests
             Assert.EndsWith("/Default.aspx", s.Url.AbsolutePath)
 
             Dim row As String() = Rows(s)(RowOf(s, subject))
-            Assert.Equal({Today.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), Today.AddDays(2).ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), "Ben Becker [ben@galnetix.test]"}, {row(1), row(3), row(6)})
+            Assert.Equal({Today.AddDays(-1).ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), Today.AddDays(2).ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), "Ben Becker [ben@galnetix.test]"}, {row(1), row(3), row(6)})
             Assert.EndsWith("rbOoFEnabled", s.Fields.First(Function(f) f.Key.EndsWith("$OofState")).Value)
 
             ' Exchange holds OOF on with the template filled from the absence and the deputy, and the forward rule.
@@ -75,12 +75,31 @@ Public Class OverviewWizardTests
             Assert.DoesNotContain("##", external)
             Assert.Contains("ben@galnetix.test", anna.Element("rules").Elements("rule").Select(Function(r) r.Element("actions").Value))
 
+            ' Editing it asks the switch question before anything is removed: leaving there keeps
+            ' the absence, Yes replaces it.
+            For Each answer As String In {Nothing, "btnYes"}
+                s.Click("gvAppointments", "EditAppointment$" & RowOf(s, subject))
+                s.Click("btnSave")
+                s.Click("btnSave")
+                s.Click("btnSave")
+                If answer Is Nothing Then s.Get("default.aspx") Else s.Click(answer)
+                Assert.Single(Rows(s).FindAll(Function(r) r(0).StartsWith(subject & " ")))
+            Next
+
             ' "In office": the running absence ends yesterday, OOF is off, the forward rule is gone.
             s.Click("btnDeactivate")
             Assert.Equal(Today.AddDays(-1).ToString("MM/dd/yyyy", CultureInfo.InvariantCulture), Rows(s)(RowOf(s, subject))(3))
             anna = Mailbox("anna@galnetix.test")
             Assert.Equal("Disabled", anna.Element("oof").Attribute("state").Value)
             Assert.Empty(anna.Element("rules").Elements("rule"))
+
+            ' One that starts today has no past part: "In office" removes it.
+            StartAbsence(s, subject & "b", Today, Today.AddDays(1))
+            s.Click("btnSave")
+            s.Click("btnSave")
+            s.Click("btnYes")
+            s.Click("btnDeactivate")
+            Assert.Equal(-1, RowOf(s, subject & "b"))
         End Using
     End Sub
 
@@ -223,6 +242,13 @@ Public Class OverviewWizardTests
                      r.ReplaceTxTVariable(user, text, True, settings))
         ' The line of an empty field goes also when it ends the text.
         Assert.Equal("Hello Anna Adler", r.ReplaceTxTVariable(user, "Hello ##givenName ##sn" & nl & "Phone: ##telephoneNumber", True, settings))
+
+        ' A line for an open end time stays, and logonWorkstations is not read as l and a rest,
+        ' in text and in HTML.
+        user.l = "Berlin"
+        user.logonWorkstations = "PC1"
+        Assert.Equal("Open end" & nl & "At PC1 in Berlin", r.ReplaceTxTVariable(user, "Open end##oofNotTimeTo" & nl & "At ##logonWorkstations in ##l", True, settings))
+        Assert.Contains("At PC1 in Berlin", r.ReplaceHTMVariable(user, "<p>At ##logonWorkstations in ##l</p>", True, settings))
 
         user.AltRecipient = "Ben Becker"
         Assert.Equal("Hello Anna Adler" & nl & "From 05.03.2026 to x 2026-03-09" & nl & "Int " & nl & "Fwd  Ben Becker" & nl & "End",
