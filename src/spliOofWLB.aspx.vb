@@ -307,7 +307,7 @@ Public Class OofWLBPage
 
     Private Sub jsccWLBEndDate_SelectedDateChanged(ByVal sender As System.Object, ByVal e As Telerik.Web.UI.Calendar.SelectedDateChangedEventArgs) Handles jsccWLBEndDate.SelectedDateChanged
 
-        If sender.Equals(jsccWLBStartDate) Then
+        If sender.Equals(jsccWLBEndDate) Then
             Dim dDate As DateTime
             Try
                 dDate = jsccWLBStartDate.SelectedDate.Value

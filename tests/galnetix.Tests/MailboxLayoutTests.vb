@@ -180,6 +180,7 @@ Public Class MailboxLayoutTests
             s.Get("OofWLB.aspx")
             Assert.EndsWith("/OofWLB.aspx", s.Url.AbsolutePath)
 
+
             s.Click("bnWLBCreateFolder")
             Dim mb As XDocument = Mailbox("ben@galnetix.test")
             Dim folder As XElement = WlbFolder(mb)
@@ -215,6 +216,13 @@ Public Class MailboxLayoutTests
             Assert.Equal("CI-Work-Life-Balance - ben@galnetix.test", Text(s, "lblWLBInfo"))
             s.Click("bnWLBGetState")
             Assert.Equal({"CI-Work-Life-Balance - ben@galnetix.test", "Priority: 1"}, {Text(s, "lblWLBInfo"), Text(s, "lblPriority")})
+            ' With the rule the dates open; an end date moved before the start goes back to the start.
+            Dim start As String = Today.AddDays(10).ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
+            s.SetField("jsccWLBStartDate", start)
+            s.PostBack("jsccWLBStartDate")
+            s.SetField("jsccWLBEndDate", Today.AddDays(5).ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture))
+            s.PostBack("jsccWLBEndDate")
+            Assert.Equal(start, s.Fields.First(Function(f) f.Key.EndsWith("$jsccWLBEndDate")).Value)
             s.Click("bnWLBDeleteRule")
             Assert.Equal("True", Text(s, "lblWLBInfo"))
             Assert.Empty(Mailbox("ben@galnetix.test").Root.Element("rules").Elements("rule"))
