@@ -118,8 +118,11 @@ Partial Public Class OofConfigPage
             .AllowTimeLine = chkAllowTimelineforEveryone.Checked
             .SubjectOnlyFromList = chkSubjectFromList.Checked
 
-            ' Convert.ToInt32 throws FormatException for an empty or non-numeric box, because no
-            ' default is applied here.
+            ' An empty box takes the default of 30. Convert.ToInt32 throws FormatException for a
+            ' non-numeric one.
+            If String.IsNullOrEmpty(tbDaydifference.Text) Then
+                tbDaydifference.Text = "30"
+            End If
             .Dayfinder = Convert.ToInt32(tbDaydifference.Text)
             .maxAppointmentDuration = iudDuration.Value
             .maxLoadBevoreMonth = iudLoadBevoreMonth.Value

@@ -62,6 +62,7 @@ Public Class OptionsAccessTests
                 Assert.Equal("on", Field(s, "cbNoOwnAD"))
                 s.SetField("txtName", name)
                 s.Check("cbNoOwnAD", False)
+                s.SetField("tbDaydifference", "")
                 s.Click("bnSave")
                 Assert.EndsWith("/default.aspx", s.Url.AbsolutePath)
             End Using
@@ -69,6 +70,7 @@ Public Class OptionsAccessTests
                 s.Get("OofConfig.aspx")
                 Assert.Equal(name, Field(s, "txtName"))
                 Assert.Null(Field(s, "cbNoOwnAD"))
+                Assert.Equal("30", Field(s, "tbDaydifference")) ' an empty box saves the default
                 Assert.Equal("oofservice", Field(s, "tbUser")) ' the directory column shows without "No own AD"
             End Using
         Finally
