@@ -734,7 +734,7 @@ Public Class OofActionPage
                 Dim tempEndDate As Date = DateTime.Parse(jsccEndTime.SelectedValue)
 
                 If DateDiff(DateInterval.Minute, startDate, tempEndDate) < 30 Then
-                    jsccEndTime.SelectedValue = startDate.AddMinutes(30)
+                    jsccEndTime.SelectedValue = startDate.AddMinutes(30).ToString("HH:mm")
                 End If
             Catch ex As Exception
                 Log.Error("jsccStartTime_SelectedIndexChanged 0: " & ex.Message)
@@ -751,9 +751,9 @@ Public Class OofActionPage
                     ' set to 10:15, start becomes 09:30. A start at midnight cannot move back, so
                     ' end is pushed forward instead, and 00:15 becomes 00:45.
                     If tempStartDate.TimeOfDay <> TimeSpan.Zero Then
-                        jsccStartTime.SelectedValue = tempStartDate.AddMinutes(-30)
+                        jsccStartTime.SelectedValue = tempStartDate.AddMinutes(-30).ToString("HH:mm")
                     Else
-                        jsccEndTime.SelectedValue = endDate.AddMinutes(30)
+                        jsccEndTime.SelectedValue = endDate.AddMinutes(30).ToString("HH:mm")
                     End If
                 End If
             Catch ex As Exception
