@@ -139,9 +139,9 @@ Partial Public Class clsWebService
                     Log.Debug("Service_Appointment_GetByExchangeID: LOCAL Displayname..." & TimeZoneInfo.Local.DisplayName)
 
                 Else
-                    ' A stored zone that differs from the item's start zone causes the item to be
-                    ' rewritten with the stored zone.
-                    If Userpropertiesinfo.UserTimezone <> myServiceAppointment.StartTimeZone.Id Then
+                    ' A stored zone that differs from the item's start zone, or an item without
+                    ' one, causes the item to be rewritten with the stored zone.
+                    If myServiceAppointment.StartTimeZone Is Nothing OrElse Userpropertiesinfo.UserTimezone <> myServiceAppointment.StartTimeZone.Id Then
                         AppointmentNeedUpdate = True
                     End If
                 End If
@@ -204,18 +204,18 @@ Partial Public Class clsWebService
                             Service_Get_Item_Appointment(recMaster)
 
                             Dim myTimezoneStart = New [Property](AppointmentPropertyPath.StartTimeZone, czone)
-                            myServiceService.UpdateItem(myItemID, myTimezoneStart)
+                            myItemID = myServiceService.UpdateItem(myItemID, myTimezoneStart)
 
                             ' A failure to set the end zone is only logged, so the body, XML and
                             ' location are still written.
                             Try
                                 Dim myTimezoneEnd = New [Property](AppointmentPropertyPath.EndTimeZone, czone)
-                                myServiceService.UpdateItem(myItemID, myTimezoneEnd)
+                                myItemID = myServiceService.UpdateItem(myItemID, myTimezoneEnd)
                             Catch ex As Exception
                                 Log.Debug("EX End-Timezone Service_Appointment_GetByExchangeID: " & ex.ToString)
                             End Try
 
-                            myServiceService.UpdateItem(myItemID, myBodyString)
+                            myItemID = myServiceService.UpdateItem(myItemID, myBodyString)
 
                             Dim plist As List(Of ExtendedProperty)
                             plist = New List(Of ExtendedProperty)
