@@ -304,11 +304,10 @@ Partial Public Class clsWebService
                                         'Mostly it is empty, so no error messages
                                     End Try
                                 Next
-                                Dim aItemProp As UserPropertiesInfo = Nothing
+                                Dim aItemProp As UserPropertiesInfo = oneApp
                                 If Not String.IsNullOrEmpty(Comment) Then
-                                    ' When all ten properties are empty, aItemProp stays Nothing
-                                    ' and the next line throws. The outer catch logs it and the
-                                    ' entry is not added.
+                                    ' When all ten properties are empty, the entry read from the
+                                    ' appointment itself stands in for the master's data.
                                     aItemProp = xmlService_XmlToAppointment(Comment)
                                 End If
 

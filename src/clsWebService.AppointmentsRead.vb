@@ -163,9 +163,10 @@ Partial Public Class clsWebService
                                     'Mostly it is empty, so no error messages
                                 End Try
                             Next
-                            ' Without the master's XML the entry cannot be expanded; the catch
-                            ' below logs it and leaves it out.
-                            Dim aItemProp As UserPropertiesInfo = xmlService_XmlToAppointment(Comment)
+                            ' Without the master's XML, the entry read from the appointment
+                            ' itself stands in for the master's data.
+                            Dim aItemProp As UserPropertiesInfo = oneApp
+                            If Not String.IsNullOrEmpty(Comment) Then aItemProp = xmlService_XmlToAppointment(Comment)
 
                             ' Minutes from the master's start date at TFrom to its Switchfrom.
                             Dim dtg As Date = aItemProp.From.Date
