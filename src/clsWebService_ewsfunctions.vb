@@ -56,8 +56,11 @@ Partial Public Class clsWebService
 
             If wfolderId IsNot Nothing Then
                 ' Runs before DeleteFolder so held mail goes back to the inbox first. Items whose
-                ' move fails are skipped there and remain in the folder when it is deleted.
+                ' move fails are skipped there; the folder is then kept with them in it.
                 Me.WLBMoveToInbox(sMailbox, False)
+                If Me.WLBMoveToInbox(sMailbox, True) > 0 Then
+                    Return "Error: folder not empty"
+                End If
                 ewsService.DeleteFolder(wfolderId)
             End If
         Catch serviceRequestException As Independentsoft.Exchange.ServiceRequestException
@@ -199,7 +202,7 @@ Partial Public Class clsWebService
         InitServiceMailbox()
 
         Dim wfromFolder As FolderId
-        wfromFolder = GetMoveFolderID(sMailbox)
+        wfromFolder = GetMoveFolderID(sNewFolderName)
         Dim sendidbox As Mailbox
         Dim rootFolderid As StandardFolderId
         Dim wsToFolder As Folder
@@ -208,7 +211,7 @@ Partial Public Class clsWebService
         If wfromFolder Is Nothing Then
             wsToFolder = New Folder(sNewFolderName, FolderClass.CalendarFolder)
             myServiceService.CreateFolder(wsToFolder, StandardFolder.MailboxRoot)
-            wfromFolder = GetWLBFolderID(sMailbox)
+            wfromFolder = GetMoveFolderID(sNewFolderName)
             If wfromFolder Is Nothing Then
                 Return False
             End If
