@@ -35,15 +35,16 @@ Public Class FileCache
     Private _readTime As DateTime = DateTime.MinValue
 
     ''' <summary>
-    ''' Reads at construction only if the file exists. The following Refresh sees an unchanged write
-    ''' time, so OnRead, and with it Deserialize, runs only after a later change. A file missing at
-    ''' first leaves _data empty and is read once it appears.
+    ''' Reads at construction only if the file exists, and hands the content to OnRead, so
+    ''' Deserialize runs for it. A file missing at first leaves _data empty and is read once it
+    ''' appears.
     ''' </summary>
     Public Sub New(ByVal fileName As String)
         _fileName = fileName
         _fileInfo = New FileInfo(_fileName)
         If _fileInfo.Exists = True Then
             ReadFile()
+            OnRead()
         End If
 
         Refresh()

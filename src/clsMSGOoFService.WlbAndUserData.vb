@@ -456,7 +456,7 @@ Partial Public Class clsMSGOoFService
                 Dim toggleOOF As Boolean = ResetOOFState
 
                 If gSettings.IsAzure Then
-                    If Now.Hour > 0 Then
+                    If Now.Hour >= 0 Then
                         If Now.Hour < 1 Then
                             toggleOOF = True
                         End If
