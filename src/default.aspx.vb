@@ -842,7 +842,6 @@ Public Class DefaultPage
                 Return True
             End If
 
-
             ' adapt filters
             If Not info.OutOfOffice Then
                 If Not String.IsNullOrEmpty(info.TFrom) Then
