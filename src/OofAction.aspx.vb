@@ -616,24 +616,24 @@ Public Class OofActionPage
                 Try
                     ' The switch time is read as "H:mm". An empty time, or one that fails to parse
                     ' or add, falls back to midnight on the switch date and shows the exception
-                    ' text.
+                    ' text. An empty switch date takes the start date.
                     If Not String.IsNullOrEmpty(jsccSwitchTime.Text) Then
                         Dim arTime() As String = Split(jsccSwitchTime.Text, ":")
                         Dim sHours As Integer = arTime(0)
                         Dim sMins As Integer = arTime(1)
 
                         Try
-                            .Switchfrom = jsccSwitchDate.SelectedDate.Value.AddHours(sHours).AddMinutes(sMins)
+                            .Switchfrom = jsccSwitchDate.SelectedDate.GetValueOrDefault(.From).AddHours(sHours).AddMinutes(sMins)
                         Catch ex As Exception
                             ShowWarning(ex.ToString)
-                            .Switchfrom = jsccSwitchDate.SelectedDate.Value.AddHours(0).AddMinutes(0)
+                            .Switchfrom = jsccSwitchDate.SelectedDate.GetValueOrDefault(.From).AddHours(0).AddMinutes(0)
                         End Try
                     Else
-                        .Switchfrom = jsccSwitchDate.SelectedDate.Value.AddHours(0).AddMinutes(0)
+                        .Switchfrom = jsccSwitchDate.SelectedDate.GetValueOrDefault(.From).AddHours(0).AddMinutes(0)
                     End If
                 Catch ex As Exception
                     ShowWarning(ex.ToString)
-                    .Switchfrom = jsccSwitchDate.SelectedDate.Value.AddHours(0).AddMinutes(0)
+                    .Switchfrom = jsccSwitchDate.SelectedDate.GetValueOrDefault(.From).AddHours(0).AddMinutes(0)
                 End Try
             End If
 

@@ -222,6 +222,13 @@ Public Class OverviewWizardTests
             ' The all-day absence ends at the start of the next day, which is still free.
             StartAbsence(s, "Day after", first.AddDays(5), first.AddDays(5))
             Assert.EndsWith("/OofAction2.aspx", s.Url.AbsolutePath)
+            ' A cleared switch date is saved as the start date.
+            s.Click("btnPrevious")
+            s.SetField("jsccSwitchDate", "")
+            s.Click("btnSave")
+            Assert.EndsWith("/OofAction2.aspx", s.Url.AbsolutePath)
+            s.Click("btnPrevious")
+            Assert.Equal(Day(first.AddDays(5)), s.Fields.First(Function(f) f.Key.EndsWith("$jsccSwitchDate")).Value)
         End Using
     End Sub
 
